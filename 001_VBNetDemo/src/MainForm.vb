@@ -269,12 +269,12 @@ Public Class MainForm
             ' DIAL is the idle state: Dial is enabled and Hangup is disabled. RECEIVING turns Dial
             ' into "Accept". CONNECTING keeps "Cancel" on Hangup; every later state shows "Hang
             ' Up".
-            If CallState = SipSdkDll.ECallState.SS_CALL_STATE_DIAL Then
+            If CallState = SipSdkDll.ECallState.SIPSDK_CallState_Free Then
                 BtnDial.Enabled = True
                 BtnHangup.Enabled = False
                 BtnDial.Text = "Dial"
                 BtnHangup.Text = "Cancel"
-            ElseIf CallState = SipSdkDll.ECallState.SS_CALL_STATE_RECEIVING Then
+            ElseIf CallState = SipSdkDll.ECallState.SIPSDK_CallState_Inbound Then
                 BtnHangup.Enabled = True
                 BtnDial.Enabled = True
                 BtnDial.Text = "Accept"
@@ -284,7 +284,7 @@ Public Class MainForm
                 BtnHangup.Enabled = True
 
                 BtnDial.Text = "Dial"
-                If CallState = SipSdkDll.ECallState.SS_CALL_STATE_CONNECTING Then
+                If CallState = SipSdkDll.ECallState.SIPSDK_CallState_Outbound Then
                     BtnHangup.Text = "Cancel"
                 Else
                     BtnHangup.Text = "Hang Up"
@@ -293,7 +293,7 @@ Public Class MainForm
 
             ' Both local and remote hold show "Un Hold", so pressing the button calls Unhold even
             ' when the remote side started the hold.
-            If CallState = SipSdkDll.ECallState.SS_CALL_STATE_LOCAL_HOLD Or CallState = SipSdkDll.ECallState.SS_CALL_STATE_REMOTE_HOLD Then
+            If CallState = SipSdkDll.ECallState.SIPSDK_CallState_LocalHeld Or CallState = SipSdkDll.ECallState.SIPSDK_CallState_RemoteHeld Then
                 BtnHold.Text = "Un Hold"
             Else
                 BtnHold.Text = "Hold"
@@ -883,7 +883,7 @@ Public Class MainForm
                 Dim LineNo As Integer = LvIncomingCalls.SelectedIndices(0)
                 Dim CallState As SipSdkDll.ECallState = SipSdk.GetCallState(LineNo)
 
-                If CallState <> SipSdkDll.ECallState.SS_CALL_STATE_DIAL Then
+                If CallState <> SipSdkDll.ECallState.SIPSDK_CallState_Free Then
                     Dim dlg As New SelectLineForm(SipSdk, LineNo)
                     dlg.ShowDialog(Me)
                 End If
@@ -920,12 +920,12 @@ Public Class MainForm
         Dim LineNo As Integer = e.Item.Index
         Dim CallState As SipSdkDll.ECallState = SipSdk.GetCallState(LineNo)
 
-        If e.Item.Checked And (CallState = SipSdkDll.ECallState.SS_CALL_STATE_CONNECTED Or CallState = SipSdkDll.ECallState.SS_CALL_STATE_LOCAL_HOLD Or CallState = SipSdkDll.ECallState.SS_CALL_STATE_REMOTE_HOLD) Then
+        If e.Item.Checked And (CallState = SipSdkDll.ECallState.SIPSDK_CallState_Connected Or CallState = SipSdkDll.ECallState.SIPSDK_CallState_LocalHeld Or CallState = SipSdkDll.ECallState.SIPSDK_CallState_RemoteHeld) Then
             ' The SDK acts on its current line, so PhoneLine must be set before ConferenceJoin or
             ' ConferenceRemove.
             SipSdk.PhoneLine = LineNo
             SipSdk.ConferenceJoin()
-        ElseIf Not e.Item.Checked And CallState = SipSdkDll.ECallState.SS_CALL_STATE_CONFERENCED Then
+        ElseIf Not e.Item.Checked And CallState = SipSdkDll.ECallState.SIPSDK_CallState_Conferenced Then
             SipSdk.PhoneLine = LineNo
             SipSdk.ConferenceRemove()
         Else
@@ -947,7 +947,7 @@ Public Class MainForm
             Dim LineNo As Integer = LvIncomingCalls.SelectedIndices(0)
             Dim CallState As SipSdkDll.ECallState = SipSdk.GetCallState(LineNo)
 
-            If CallState = SipSdkDll.ECallState.SS_CALL_STATE_DIAL Then
+            If CallState = SipSdkDll.ECallState.SIPSDK_CallState_Free Then
                 Dim RemoteURI As String = GetSipUri()
                 ShowPagerForm(True, RemoteURI)
             Else
@@ -1140,7 +1140,7 @@ Public Class MainForm
         dEnergy = SipSdk.SpeakerEnergy
         PbSpeakerEnergy.Value = CInt(dEnergy)
 
-        dEnergy = SipSdk.SpeakerEnergy
+        dEnergy = SipSdk.MicrophoneEnergy
         PbMicrophoneEnergy.Value = CInt(dEnergy)
 
     End Sub

@@ -48,9 +48,9 @@ Public Class SelectLineForm
             Me.BtnTransfer.Enabled = False
         Else
             Dim destCallState As SipSdkDll.ECallState = SipSdk.GetCallState(DestinationLine)
-            If (destCallState = SipSdkDll.ECallState.Prepared _
-                Or destCallState = SipSdkDll.ECallState.Hold _
-                Or destCallState = SipSdkDll.ECallState.Incoming) Then
+            If (destCallState = SipSdkDll.ECallState.SIPSDK_CallState_Free _
+                Or destCallState = SipSdkDll.ECallState.SIPSDK_CallState_LocalHeld _
+                Or destCallState = SipSdkDll.ECallState.SIPSDK_CallState_Inbound) Then
                 Me.BtnTransfer.Enabled = True
             Else
                 Me.BtnTransfer.Enabled = False

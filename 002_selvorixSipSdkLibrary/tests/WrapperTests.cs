@@ -1,0 +1,115 @@
+using System;
+using System.IO;
+using System.Windows.Forms;
+using selvorix.SipSdkLibrary;
+using Xunit;
+
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
+namespace selvorix.SipSdkLibrary.Tests
+{
+	public class WrapperTests : IDisposable
+	{
+		private readonly Control control = new Control();
+		private readonly SipSdkDllWrapper sdk;
+
+		public WrapperTests()
+		{
+			sdk = new SipSdkDllWrapper(control);
+		}
+
+		public void Dispose()
+		{
+			sdk.Dispose();
+			control.Dispose();
+		}
+
+		[Fact]
+		public void FailingCallThrowsTheEngineCodeAndLastErrorSaysWhy()
+		{
+			var ex = Assert.Throws<SipSdkException>(() => sdk.PhoneLine = 99);
+			Assert.Equal(SipSdkDll.E_INVALIDARG, ex.HResult);
+			Assert.Contains("99", sdk.LastError);
+
+			ex = Assert.Throws<SipSdkException>(() => sdk.SpeakerVolume = 101);
+			Assert.Equal(SipSdkDll.E_INVALIDARG, ex.HResult);
+			Assert.Equal(50, sdk.SpeakerVolume);
+		}
+
+		[Fact]
+		public void SetLicenseKeyIsRefused()
+		{
+			var ex = Assert.Throws<SipSdkException>(() => sdk.SetLicenseKey("customer", "key"));
+			Assert.Equal(SipSdkDll.E_INVALIDLICENSEKEY, ex.HResult);
+		}
+
+		[Fact]
+		public void StoredConfigurationLoadsIntoANewInstance()
+		{
+			sdk.UserID = "alice";
+			sdk.RegistrationProxy = "127.0.0.1";
+			sdk.AddSipAccount();
+			sdk.ActiveSipAccount = 1;
+			sdk.UserID = "bob";
+			sdk.Password = "secret";
+			sdk.UDPPort = 5070;
+			sdk.EchoTail = 120;
+			sdk.DndEnabled = true;
+			sdk.ForwardURI = "sip:carol@127.0.0.1";
+			sdk.SetAudioCodecIndex(1, 0);
+			sdk.DeselectVoiceCodec(1);
+			string path = Path.GetTempFileName();
+
+			sdk.StoreConfiguration(path);
+			using (var other = new SipSdkDllWrapper(control))
+			{
+				other.LoadConfiguration(path);
+				Assert.Equal(2, other.SipAccountCount);
+				Assert.Equal(1, other.ActiveSipAccount);
+				Assert.Equal("bob", other.UserID);
+				Assert.Equal("secret", other.Password);
+				other.ActiveSipAccount = 0;
+				Assert.Equal("alice", other.UserID);
+				Assert.Equal(0, other.GetSipAccountIndex("sip:alice@127.0.0.1"));
+				Assert.Equal(5070, other.UDPPort);
+				Assert.Equal(120, other.EchoTail);
+				Assert.True(other.DndEnabled);
+				Assert.Equal("sip:carol@127.0.0.1", other.ForwardURI);
+				Assert.Equal("PCMA", other.GetVoiceCodecName(0));
+				Assert.Equal("PCMU", other.GetVoiceCodecName(1));
+				var ex = Assert.Throws<SipSdkException>(() => other.LoadConfiguration(path + ".missing"));
+				Assert.Equal(SipSdkDll.E_FAIL, ex.HResult);
+			}
+			File.Delete(path);
+		}
+
+		[Fact]
+		public void UrlHelpersSplitAUri()
+		{
+			string url = "\"Bob\" <sip:bob@host:5070>;tag=1";
+			Assert.Equal("Bob", sdk.URLGetDisplayName(url));
+			Assert.Equal("bob", sdk.URLGetUserName(url));
+			Assert.Equal("host", sdk.URLGetHost(url));
+			Assert.Equal(5070, sdk.URLGetPort(url));
+			Assert.Equal("bob@host", sdk.URLGetAOR(url));
+			Assert.Equal("", sdk.URLGetDisplayName("bob@host"));
+			Assert.Equal(5060, sdk.URLGetPort("bob@host"));
+			Assert.Equal("bob@host", sdk.URLGetAOR("sip:bob@host;transport=udp"));
+			var ex = Assert.Throws<SipSdkException>(() => sdk.URLGetHost("sip:bob@"));
+			Assert.Equal(SipSdkDll.E_INVALIDARG, ex.HResult);
+		}
+
+		[Fact]
+		public void LocalAddressesListThisMachine()
+		{
+			int count = sdk.LocalIPsCount;
+			var addresses = new System.Collections.Generic.List<string>();
+			for (int i = 0; i < count; i++)
+			{
+				addresses.Add(sdk.GetLocalIP(i));
+			}
+			Assert.Contains("127.0.0.1", addresses);
+			Assert.Equal("lo", sdk.GetNetworkAdapter(addresses.IndexOf("127.0.0.1")));
+		}
+	}
+}
