@@ -13,6 +13,7 @@ Friend Class Phone
 
     Friend ReadOnly Form As MainForm
     Friend ReadOnly MessageBoxes As New List(Of String)
+    Friend ReadOnly StatusHistory As New List(Of String)
     Private ReadOnly Watcher As New Timer With {.Interval = 50}
     Private ReadOnly BoxWatcher As New Timer With {.Interval = 50}
     Private DialogHandlers As New Dictionary(Of Type, Action(Of Form))
@@ -44,6 +45,7 @@ Friend Class Phone
         BoxWatcher.Start()
         If onStartDialog IsNot Nothing Then OnDialog(onStartDialog)
         Form = Global.VBNetDemo.My.MyProject.Forms.MainForm
+        AddHandler Form.TsslStatus.TextChanged, Sub() StatusHistory.Add(Form.TsslStatus.Text)
         Form.Show()
         Pump()
     End Sub

@@ -16,6 +16,7 @@
 #include <poll.h>
 #include <pthread.h>
 #include <stdarg.h>
+#include <stddef.h>
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
@@ -65,13 +66,48 @@ typedef struct {
     char regproxy[SMALL], outproxy[SMALL], identity[SMALL];
 } account_t;
 
+typedef struct { struct sockaddr_in sa; int tcp; } dest_t;
+
+#define MAXHDR 64
+typedef struct {
+    int is_req, code;
+    char method[32], ruri[MAXSTR], reason[SMALL];
+    int nh;
+    char *hname[MAXHDR], *hval[MAXHDR];
+    char *body;
+    int bodylen;
+    char buf[16384];
+} sipmsg_t;
+
 typedef struct {
     int state;
     char remote[MAXSTR];
     int code;
     char text[SMALL];
     int codec; /* index into CODECS, -1 when no call */
+    /* the dialog */
+    char call_id[SMALL], local_tag[64], from_hdr[MAXSTR], to_hdr[MAXSTR], ruri[MAXSTR], target[MAXSTR];
+    char routes[2048], invite_branch[64];
+    int cseq, invite_cseq, refer_cseq, pending, redirected, answered, media_started;
+    sipmsg_t *invite; /* an inbound INVITE, kept to answer it */
+    dest_t invite_src;
+    /* media */
+    int rtp_fd, rtp_port, remote_pts[8], nremote_pts;
+    struct sockaddr_in rtp_peer;
 } line_t;
+
+enum { PEND_NONE, PEND_HOLD, PEND_UNHOLD };
+
+typedef struct pager {
+    char call_id[SMALL], uri[MAXSTR], *text;
+    double sent;
+    int sync, done, code;
+    char reason[SMALL];
+    struct pager *next;
+} pager_t;
+
+typedef struct { int fd; struct sockaddr_in sa; char buf[65536]; int len; } conn_t;
+#define MAXCONN 16
 
 static const struct { const char *name; int pt; } CODECS[] = { { "PCMU", 0 }, { "PCMA", 8 } };
 #define NCODECS 2
@@ -82,7 +118,7 @@ typedef struct instance {
     account_t *accounts;
     int naccounts, active;
     line_t *lines;
-    int max_lines, cur_line;
+    int max_lines, cur_line, max_lines_alloc;
     int udp_port, tcp_port, reg_expiration, nat_keepalive, rtp_port_start;
     char forward_uri[MAXSTR], ringtone[MAXSTR], accept_language[SMALL];
     int dnd, play_ringtone, agc, aec, noise_reduction, echo_tail;
@@ -97,8 +133,17 @@ typedef struct instance {
     /* network */
     int initialized, stop;
     pthread_t thread;
+    pthread_cond_t cond;
     int udp_fd, tcp_fd, wake[2];
+    char listen_ip[64];
+    conn_t conns[MAXCONN];
     event_t *ev_head, *ev_tail;
+    /* registration */
+    char reg_call_id[SMALL], reg_tag[64];
+    int reg_cseq, reg_account, reg_expires, reg_auth_tried;
+    double reg_sent, reg_refresh, keepalive_next, stun_sent;
+    unsigned char stun_id[12];
+    pager_t *pagers;
 } inst_t;
 
 /* ---------- helpers ---------- */
@@ -246,11 +291,23 @@ static void local_uri(account_t *a, char *out, size_t size)
 
 /* ---------- instance ---------- */
 
+static void clear_line(line_t *l)
+{
+    if (l->rtp_fd > 0) close(l->rtp_fd);
+    free(l->invite);
+    memset(l, 0, sizeof *l);
+    l->state = CS_FREE;
+    l->codec = -1;
+    l->rtp_fd = -1;
+}
+
 static void free_lines(inst_t *p)
 {
+    for (int i = 0; p->lines && i < p->max_lines_alloc; i++) clear_line(&p->lines[i]);
     free(p->lines);
     p->lines = calloc(p->max_lines, sizeof(line_t));
-    for (int i = 0; i < p->max_lines; i++) { p->lines[i].state = CS_FREE; p->lines[i].codec = -1; }
+    p->max_lines_alloc = p->max_lines;
+    for (int i = 0; i < p->max_lines; i++) { p->lines[i].rtp_fd = -1; clear_line(&p->lines[i]); }
     p->cur_line = 0;
 }
 
@@ -259,6 +316,7 @@ void *SIPSDK_Create(void *window)
     (void)window;
     inst_t *p = calloc(1, sizeof *p);
     pthread_mutex_init(&p->lock, NULL);
+    pthread_cond_init(&p->cond, NULL);
     p->naccounts = 1;
     p->accounts = calloc(1, sizeof(account_t));
     p->max_lines = 4;
@@ -728,16 +786,1156 @@ SET_CB(OnPostPagerMessageResult, EV_PAGER_RESULT)
 SET_CB(OnOutgoingSipRequest, EV_OUT_REQ) SET_CB(OnOutgoingSipResponse, EV_OUT_RESP)
 SET_CB(OnIncomingSipRequest, EV_IN_REQ) SET_CB(OnIncomingSipResponse, EV_IN_RESP)
 
-/* ---------- engine thread ---------- */
+static int bind_socket(int type, const char *ip, int port);
+
+/* ---------- SIP messages ---------- */
+
+static const char *COMPACT[][2] = { { "i", "Call-ID" }, { "f", "From" }, { "t", "To" }, { "v", "Via" }, { "m", "Contact" },
+    { "l", "Content-Length" }, { "c", "Content-Type" }, { "s", "Subject" }, { "r", "Refer-To" }, { "k", "Supported" } };
+
+static int parse_msg(const char *data, int len, sipmsg_t *m)
+{
+    memset(m, 0, offsetof(sipmsg_t, buf));
+    if (len <= 0 || len >= (int)sizeof m->buf) return -1;
+    memcpy(m->buf, data, len);
+    m->buf[len] = 0;
+    char *end = strstr(m->buf, "\r\n\r\n");
+    if (!end) return -1;
+    *end = 0;
+    m->body = end + 4;
+    m->bodylen = len - (int)(m->body - m->buf);
+    char *save, *line = strtok_r(m->buf, "\r\n", &save);
+    if (!line) return -1;
+    if (!strncmp(line, "SIP/2.0 ", 8)) {
+        m->code = atoi(line + 8);
+        char *r = strchr(line + 8, ' ');
+        copystr(m->reason, r ? r + 1 : "", sizeof m->reason);
+    } else {
+        m->is_req = 1;
+        if (sscanf(line, "%31s %511s", m->method, m->ruri) != 2) return -1;
+    }
+    while ((line = strtok_r(NULL, "\r\n", &save)) && m->nh < MAXHDR) {
+        char *colon = strchr(line, ':');
+        if (!colon) continue;
+        char *e = colon;
+        while (e > line && isspace((unsigned char)e[-1])) e--;
+        *e = 0;
+        char *v = colon + 1;
+        while (isspace((unsigned char)*v)) v++;
+        for (size_t c = 0; c < sizeof COMPACT / sizeof *COMPACT; c++)
+            if (!strcasecmp(line, COMPACT[c][0])) line = (char *)COMPACT[c][1];
+        m->hname[m->nh] = line;
+        m->hval[m->nh++] = v;
+    }
+    const char *cl = NULL;
+    for (int h = 0; h < m->nh; h++) if (!strcasecmp(m->hname[h], "Content-Length")) cl = m->hval[h];
+    if (cl && atoi(cl) >= 0 && atoi(cl) < m->bodylen) m->bodylen = atoi(cl);
+    m->body[m->bodylen] = 0;
+    return 0;
+}
+
+static const char *hdr(sipmsg_t *m, const char *name)
+{
+    for (int h = 0; h < m->nh; h++) if (!strcasecmp(m->hname[h], name)) return m->hval[h];
+    return "";
+}
+
+/* The URI of a header value such as From, To or Contact. */
+static void hdr_uri(const char *v, char *out, size_t size)
+{
+    const char *lt = strchr(v, '<');
+    if (lt) snprintf(out, size, "%.*s", (int)strcspn(lt + 1, ">"), lt + 1);
+    else snprintf(out, size, "%.*s", (int)strcspn(v, ";, \t"), v);
+}
+
+static void hdr_param(const char *v, const char *name, char *out, size_t size)
+{
+    char key[64];
+    const char *gt = strchr(v, '>');
+    snprintf(key, sizeof key, ";%s=", name);
+    const char *s = strcasestr(gt ? gt : v, key);
+    if (s) snprintf(out, size, "%.*s", (int)strcspn(s + strlen(key), ";, \t>"), s + strlen(key));
+    else out[0] = 0;
+}
+
+static int cseq_num(sipmsg_t *m) { return atoi(hdr(m, "CSeq")); }
+
+static const char *cseq_method(sipmsg_t *m)
+{
+    const char *c = hdr(m, "CSeq");
+    while (*c && !isalpha((unsigned char)*c)) c++;
+    return c;
+}
+
+static void random_token(char *out, size_t size)
+{
+    static unsigned counter;
+    snprintf(out, size, "%08lx%04x", (unsigned long)random(), ++counter & 0xffff);
+}
+
+static void full_uri(const char *uri, char *out, size_t size)
+{
+    if (!strncasecmp(uri, "sip:", 4) || !strncasecmp(uri, "sips:", 5)) copystr(out, uri, size);
+    else snprintf(out, size, "sip:%s", uri);
+}
+
+/* ---------- transport ---------- */
+
+static int resolve(const char *host, int port, dest_t *d, int tcp)
+{
+    struct addrinfo hints = { .ai_family = AF_INET }, *res;
+    char portstr[16];
+    snprintf(portstr, sizeof portstr, "%d", port);
+    memset(d, 0, sizeof *d);
+    d->tcp = tcp;
+    if (getaddrinfo(host, portstr, &hints, &res)) return -1;
+    memcpy(&d->sa, res->ai_addr, sizeof d->sa);
+    freeaddrinfo(res);
+    return 0;
+}
+
+static int resolve_uri(inst_t *p, const char *uri, dest_t *d)
+{
+    url_t u;
+    if (parse_url(uri, &u)) return -1;
+    return resolve(u.host, u.port, d, p->udp_fd < 0);
+}
+
+/* The address of this machine that the peer reaches us at. */
+static void local_ip_for(inst_t *p, dest_t *d, char *out)
+{
+    struct sockaddr_in a;
+    socklen_t len = sizeof a;
+    if (p->listen_ip[0]) { copystr(out, p->listen_ip, 64); return; }
+    int fd = socket(AF_INET, SOCK_DGRAM, 0);
+    strcpy(out, "127.0.0.1");
+    if (fd >= 0 && !connect(fd, (struct sockaddr *)&d->sa, sizeof d->sa) && !getsockname(fd, (struct sockaddr *)&a, &len))
+        inet_ntop(AF_INET, &a.sin_addr, out, 64);
+    if (fd >= 0) close(fd);
+}
+
+static int sip_port(inst_t *p) { return p->udp_fd >= 0 ? p->udp_port : p->tcp_port; }
+static const char *transport(inst_t *p) { return p->udp_fd >= 0 ? "UDP" : "TCP"; }
+
+static int conn_for(inst_t *p, dest_t *d)
+{
+    int i;
+    for (i = 0; i < MAXCONN; i++)
+        if (p->conns[i].fd > 0 && p->conns[i].sa.sin_addr.s_addr == d->sa.sin_addr.s_addr && p->conns[i].sa.sin_port == d->sa.sin_port)
+            return i;
+    for (i = 0; i < MAXCONN && p->conns[i].fd > 0; i++) {}
+    if (i == MAXCONN) return -1;
+    int fd = socket(AF_INET, SOCK_STREAM, 0);
+    if (fd < 0 || connect(fd, (struct sockaddr *)&d->sa, sizeof d->sa)) { if (fd >= 0) close(fd); return -1; }
+    p->conns[i].fd = fd;
+    p->conns[i].sa = d->sa;
+    p->conns[i].len = 0;
+    return i;
+}
+
+static void log_msg(inst_t *p, const char *dir, const char *text, dest_t *d)
+{
+    if (!p->log_enabled) return;
+    FILE *f = fopen("VoIPSIPDll.log", "a");
+    if (!f) return;
+    fprintf(f, "%s %s:%d\n%s\n", dir, inet_ntoa(d->sa.sin_addr), ntohs(d->sa.sin_port), text);
+    fclose(f);
+}
+
+static void send_text(inst_t *p, dest_t *d, const char *text, int is_req)
+{
+    int len = strlen(text);
+    if (!d->tcp && p->udp_fd >= 0) {
+        if (sendto(p->udp_fd, text, len, 0, (struct sockaddr *)&d->sa, sizeof d->sa) < 0) {}
+    } else {
+        int c = conn_for(p, d);
+        if (c < 0 || write(p->conns[c].fd, text, len) != len) { fail(p, E_FAIL, "Can't send to %s:%d", inet_ntoa(d->sa.sin_addr), ntohs(d->sa.sin_port)); return; }
+    }
+    log_msg(p, "Sent to", text, d);
+    post(p, is_req ? EV_OUT_REQ : EV_OUT_RESP, text, inet_ntoa(d->sa.sin_addr), NULL, ntohs(d->sa.sin_port), 0);
+}
+
+/* Sends a request; the Via and Contact name this machine as the peer reaches it. */
+static void send_request(inst_t *p, dest_t *d, const char *method, const char *ruri, const char *branch,
+    const char *from, const char *to, const char *call_id, int cseq, const char *extra, const char *ctype, const char *body)
+{
+    char ip[64], msg[16384], contact[MAXSTR];
+    account_t *a = acc(p);
+    local_ip_for(p, d, ip);
+    snprintf(contact, sizeof contact, "<sip:%s@%s:%d%s>", a->user, ip, sip_port(p), d->tcp ? ";transport=tcp" : "");
+    snprintf(msg, sizeof msg,
+        "%s %s SIP/2.0\r\nVia: SIP/2.0/%s %s:%d;branch=z9hG4bK%s;rport\r\nMax-Forwards: 70\r\nFrom: %s\r\nTo: %s\r\n"
+        "Call-ID: %s\r\nCSeq: %d %s\r\nContact: %s\r\n%s%s%s%sContent-Length: %d\r\n\r\n%s",
+        method, ruri, transport(p), ip, sip_port(p), branch, from, to, call_id, cseq, method, contact,
+        extra ? extra : "", ctype ? "Content-Type: " : "", ctype ? ctype : "", ctype ? "\r\n" : "",
+        body ? (int)strlen(body) : 0, body ? body : "");
+    send_text(p, d, msg, 1);
+}
+
+/* Answers a request at the address it came from. */
+static void send_response(inst_t *p, sipmsg_t *req, dest_t *src, int code, const char *reason, const char *to_tag,
+    const char *extra, const char *ctype, const char *body)
+{
+    char msg[16384], ip[64];
+    int n = snprintf(msg, sizeof msg, "SIP/2.0 %d %s\r\n", code, reason);
+    for (int h = 0; h < req->nh; h++)
+        if (!strcasecmp(req->hname[h], "Via") || !strcasecmp(req->hname[h], "Record-Route"))
+            n += snprintf(msg + n, sizeof msg - n, "%s: %s\r\n", req->hname[h], req->hval[h]);
+    char tag[64];
+    hdr_param(hdr(req, "To"), "tag", tag, sizeof tag);
+    n += snprintf(msg + n, sizeof msg - n, "From: %s\r\nTo: %s%s%s\r\nCall-ID: %s\r\nCSeq: %s\r\n", hdr(req, "From"), hdr(req, "To"),
+        !tag[0] && to_tag && code > 100 ? ";tag=" : "", !tag[0] && to_tag && code > 100 ? to_tag : "", hdr(req, "Call-ID"), hdr(req, "CSeq"));
+    if (code < 300 && code > 100) {
+        local_ip_for(p, src, ip);
+        n += snprintf(msg + n, sizeof msg - n, "Contact: <sip:%s@%s:%d%s>\r\n", acc(p)->user, ip, sip_port(p), src->tcp ? ";transport=tcp" : "");
+    }
+    snprintf(msg + n, sizeof msg - n, "%s%s%s%sContent-Length: %d\r\n\r\n%s", extra ? extra : "", ctype ? "Content-Type: " : "",
+        ctype ? ctype : "", ctype ? "\r\n" : "", body ? (int)strlen(body) : 0, body ? body : "");
+    send_text(p, src, msg, 0);
+}
+
+/* ---------- digest authentication ---------- */
+
+#include <openssl/evp.h>
+
+static void md5_hex(const char *text, char *out)
+{
+    unsigned char d[16];
+    unsigned int n = 0;
+    EVP_Digest(text, strlen(text), d, &n, EVP_md5(), NULL);
+    for (int i = 0; i < 16; i++) sprintf(out + 2 * i, "%02x", d[i]);
+}
+
+static void quoted_param(const char *v, const char *name, char *out, size_t size)
+{
+    char key[64];
+    snprintf(key, sizeof key, "%s=", name);
+    const char *s = v;
+    out[0] = 0;
+    while ((s = strcasestr(s, key))) {
+        if (s == v || s[-1] == ' ' || s[-1] == ',' || s[-1] == '\t') break;
+        s++;
+    }
+    if (!s) return;
+    s += strlen(key);
+    if (*s == '"') snprintf(out, size, "%.*s", (int)strcspn(s + 1, "\""), s + 1);
+    else snprintf(out, size, "%.*s", (int)strcspn(s, ", \t"), s);
+}
+
+/* The Authorization header that answers a 401 or 407 challenge. */
+static void digest_header(account_t *a, sipmsg_t *resp, const char *method, const char *uri, char *out, size_t size)
+{
+    const char *challenge = resp->code == 407 ? hdr(resp, "Proxy-Authenticate") : hdr(resp, "WWW-Authenticate");
+    char realm[SMALL], nonce[SMALL], opaque[SMALL], qop[64], buf[3 * MAXSTR], ha1[33], ha2[33], response[33], cnonce[32];
+    quoted_param(challenge, "realm", realm, sizeof realm);
+    quoted_param(challenge, "nonce", nonce, sizeof nonce);
+    quoted_param(challenge, "opaque", opaque, sizeof opaque);
+    quoted_param(challenge, "qop", qop, sizeof qop);
+    const char *user = a->login[0] ? a->login : a->user;
+    const char *r = a->realm[0] ? a->realm : realm;
+    snprintf(buf, sizeof buf, "%s:%s:%s", user, r, a->password);
+    md5_hex(buf, ha1);
+    snprintf(buf, sizeof buf, "%s:%s", method, uri);
+    md5_hex(buf, ha2);
+    random_token(cnonce, sizeof cnonce);
+    if (strstr(qop, "auth")) snprintf(buf, sizeof buf, "%s:%s:00000001:%s:auth:%s", ha1, nonce, cnonce, ha2);
+    else snprintf(buf, sizeof buf, "%s:%s:%s", ha1, nonce, ha2);
+    md5_hex(buf, response);
+    int n = snprintf(out, size, "%s: Digest username=\"%s\", realm=\"%s\", nonce=\"%s\", uri=\"%s\", response=\"%s\", algorithm=MD5",
+        resp->code == 407 ? "Proxy-Authorization" : "Authorization", user, r, nonce, uri, response);
+    if (opaque[0]) n += snprintf(out + n, size - n, ", opaque=\"%s\"", opaque);
+    if (strstr(qop, "auth")) n += snprintf(out + n, size - n, ", qop=auth, nc=00000001, cnonce=\"%s\"", cnonce);
+    snprintf(out + n, size - n, "\r\n");
+}
+
+/* ---------- registration ---------- */
+
+static void send_register(inst_t *p, const char *auth)
+{
+    account_t *a = &p->accounts[p->reg_account];
+    char ruri[MAXSTR], from[MAXSTR], extra[2 * MAXSTR], branch[32];
+    url_t u;
+    dest_t d;
+    parse_url(a->regproxy, &u);
+    snprintf(ruri, sizeof ruri, "sip:%s%s%.0d", u.host, strchr(a->regproxy, ':') ? ":" : "", strchr(a->regproxy, ':') ? u.port : 0);
+    if (resolve_uri(p, a->outproxy[0] ? a->outproxy : a->regproxy, &d)) {
+        p->reg_sent = 0;
+        p->reg_code = 408;
+        copystr(p->reg_text, "Request Timeout", sizeof p->reg_text);
+        fail(p, E_FAIL, "Can't resolve %s", a->regproxy);
+        local_uri(a, from, sizeof from);
+        post(p, EV_REGISTER_FAILED, from, NULL, NULL, CAUSE_COULDNOTCONNECT, 0);
+        return;
+    }
+    snprintf(from, sizeof from, "<sip:%s@%s>", a->user, a->regproxy);
+    char fromtag[MAXSTR];
+    snprintf(fromtag, sizeof fromtag, "%s;tag=%s", from, p->reg_tag);
+    snprintf(extra, sizeof extra, "Expires: %d\r\n%s", p->reg_expires, auth ? auth : "");
+    random_token(branch, sizeof branch);
+    p->reg_cseq++;
+    send_request(p, &d, "REGISTER", ruri, branch, fromtag, from, p->reg_call_id, p->reg_cseq, extra, NULL, NULL);
+    p->reg_sent = now_s();
+}
+
+static int start_register(inst_t *p, int expires)
+{
+    if (!p) return E_POINTER;
+    pthread_mutex_lock(&p->lock);
+    int r = S_OK;
+    if (!p->initialized) r = fail(p, E_NOTINITIALIZED, "The engine is not initialized");
+    else if (!acc(p)->regproxy[0] || !acc(p)->user[0]) r = fail(p, E_FAIL, "The SIP account has no user ID or registration proxy");
+    else {
+        if (!p->reg_call_id[0] || p->reg_account != p->active) { random_token(p->reg_call_id, sizeof p->reg_call_id); random_token(p->reg_tag, sizeof p->reg_tag); }
+        p->reg_account = p->active;
+        p->reg_expires = expires;
+        p->reg_auth_tried = 0;
+        p->reg_refresh = 0;
+        send_register(p, NULL);
+    }
+    pthread_mutex_unlock(&p->lock);
+    return r;
+}
+
+int SIPSDK_Register(inst_t *p) { return start_register(p, p ? p->reg_expiration : 0); }
+int SIPSDK_UnRegister(inst_t *p) { return start_register(p, 0); }
+
+static void on_register_response(inst_t *p, sipmsg_t *m)
+{
+    char uri[MAXSTR], auth[2 * MAXSTR], ruri[MAXSTR];
+    account_t *a = &p->accounts[p->reg_account < p->naccounts ? p->reg_account : 0];
+    if (m->code < 200 || !p->reg_sent || cseq_num(m) != p->reg_cseq) return;
+    local_uri(a, uri, sizeof uri);
+    if ((m->code == 401 || m->code == 407) && !p->reg_auth_tried) {
+        p->reg_auth_tried = 1;
+        url_t u;
+        parse_url(a->regproxy, &u);
+        snprintf(ruri, sizeof ruri, "sip:%s%s%.0d", u.host, strchr(a->regproxy, ':') ? ":" : "", strchr(a->regproxy, ':') ? u.port : 0);
+        digest_header(a, m, "REGISTER", ruri, auth, sizeof auth);
+        send_register(p, auth);
+        return;
+    }
+    p->reg_sent = 0;
+    p->reg_code = m->code;
+    copystr(p->reg_text, m->reason, sizeof p->reg_text);
+    if (m->code < 300) {
+        if (p->reg_expires > 0) {
+            p->reg_refresh = now_s() + (p->reg_expires > 10 ? p->reg_expires * 0.9 : p->reg_expires);
+            post(p, EV_REGISTERED, uri, NULL, NULL, 0, 0);
+        } else post(p, EV_UNREGISTERED, uri, NULL, NULL, 0, 0);
+    } else {
+        int cause = m->code == 401 || m->code == 403 || m->code == 407 ? CAUSE_NOTAUTHORIZED : CAUSE_COULDNOTCONNECT;
+        post(p, EV_REGISTER_FAILED, uri, NULL, NULL, cause, 0);
+    }
+}
+
+/* ---------- keep-alive, STUN and TURN ---------- */
+
+static void send_stun(inst_t *p)
+{
+    dest_t d;
+    unsigned char req[20] = { 0x00, 0x01, 0x00, 0x00, 0x21, 0x12, 0xA4, 0x42 };
+    if (p->udp_fd < 0 || resolve(p->stun_server, p->stun_port, &d, 0)) { p->stun_sent = now_s() - 10; return; }
+    for (int i = 0; i < 12; i++) p->stun_id[i] = random() & 0xff;
+    memcpy(req + 8, p->stun_id, 12);
+    if (sendto(p->udp_fd, req, sizeof req, 0, (struct sockaddr *)&d.sa, sizeof d.sa) < 0) {}
+    p->stun_sent = now_s();
+}
+
+static void on_stun(inst_t *p, unsigned char *b, int len)
+{
+    if (len < 20 || !p->stun_sent || memcmp(b + 8, p->stun_id, 12)) return;
+    p->stun_sent = 0;
+    post(p, (b[0] == 0x01 && b[1] == 0x01) ? EV_STUN_OK : EV_STUN_FAIL, NULL, NULL, NULL, 0, 0);
+}
+
+int SIPSDK_EnableKeepAlive(inst_t *p, int seconds)
+{
+    if (!p) return E_POINTER;
+    if (seconds <= 0) return fail(p, E_INVALIDARG, "The keep-alive interval must be positive");
+    LOCKED(p, p->nat_keepalive = seconds; p->keepalive_next = now_s() + seconds);
+    return S_OK;
+}
+
+int SIPSDK_DisableKeepAlive(inst_t *p) { LOCKED(p, p->nat_keepalive = 0); return S_OK; }
+
+int SIPSDK_EnableSTUN(inst_t *p, const char *server, int port)
+{
+    if (!p) return E_POINTER;
+    if (!server || !*server || port <= 0 || port > 65535) return fail(p, E_INVALIDARG, "A STUN server and port are needed");
+    LOCKED(p, copystr(p->stun_server, server, sizeof p->stun_server); p->stun_port = port; p->stun_enabled = 1;
+           if (p->initialized) send_stun(p));
+    return S_OK;
+}
+
+int SIPSDK_DisableSTUN(inst_t *p) { LOCKED(p, p->stun_enabled = 0; p->stun_sent = 0); return S_OK; }
+
+int SIPSDK_EnableTURN(inst_t *p, const char *server, int port, const char *user, const char *password)
+{
+    if (!p) return E_POINTER;
+    if (!server || !*server || port <= 0 || port > 65535) return fail(p, E_INVALIDARG, "A TURN server and port are needed");
+    LOCKED(p, copystr(p->turn_server, server, sizeof p->turn_server); p->turn_port = port;
+           copystr(p->turn_user, user, sizeof p->turn_user); copystr(p->turn_password, password, sizeof p->turn_password));
+    return S_OK;
+}
+
+int SIPSDK_DisableTURN(inst_t *p) { LOCKED(p, p->turn_server[0] = 0); return S_OK; }
+
+/* ---------- SDP ---------- */
+
+static int bind_rtp(inst_t *p, line_t *l, int line)
+{
+    if (l->rtp_fd >= 0) return 0;
+    for (int port = p->rtp_port_start + 2 * line; port < p->rtp_port_start + 2000; port += 2 * p->max_lines) {
+        int fd = bind_socket(SOCK_DGRAM, p->listen_ip, port);
+        if (fd >= 0) { l->rtp_fd = fd; l->rtp_port = port; return 0; }
+    }
+    return -1;
+}
+
+/* The SDP of this side: the selected codecs, or only the negotiated one once there is one. */
+static void make_sdp(inst_t *p, line_t *l, dest_t *d, const char *direction, char *out, size_t size)
+{
+    char ip[64], fmts[64] = "", maps[SMALL] = "";
+    local_ip_for(p, d, ip);
+    for (int i = 0; i < NCODECS; i++) {
+        int c = p->codec_order[i];
+        if (l->codec >= 0 ? c != l->codec : !p->codec_sel[i]) continue;
+        snprintf(fmts + strlen(fmts), sizeof fmts - strlen(fmts), " %d", CODECS[c].pt);
+        snprintf(maps + strlen(maps), sizeof maps - strlen(maps), "a=rtpmap:%d %s/8000\r\n", CODECS[c].pt, CODECS[c].name);
+    }
+    snprintf(out, size, "v=0\r\no=- %ld %ld IN IP4 %s\r\ns=-\r\nc=IN IP4 %s\r\nt=0 0\r\nm=audio %d RTP/AVP%s\r\n%sa=%s\r\n",
+        (long)time(NULL), (long)time(NULL), ip, ip, l->rtp_port, fmts, maps, direction);
+}
+
+static int has_selected(inst_t *p)
+{
+    for (int i = 0; i < NCODECS; i++) if (p->codec_sel[i]) return 1;
+    return 0;
+}
+
+/* Reads the peer's media address and payload types; returns its direction attribute. */
+static const char *read_sdp(line_t *l, const char *sdp)
+{
+    const char *c = strstr(sdp, "c=IN IP4 "), *m = strstr(sdp, "m=audio ");
+    if (c) { char ip[64]; sscanf(c + 9, "%63s", ip); inet_pton(AF_INET, ip, &l->rtp_peer.sin_addr); }
+    l->rtp_peer.sin_family = AF_INET;
+    l->nremote_pts = 0;
+    if (m) {
+        int port, n = 0;
+        const char *s = m + 8;
+        sscanf(s, "%d", &port);
+        l->rtp_peer.sin_port = htons(port);
+        s = strstr(s, "RTP/AVP");
+        while (s && (s = strchr(s, ' ')) && s < strstr(m, "\r\n") && l->nremote_pts < 8) {
+            if (sscanf(s, " %d%n", &l->remote_pts[l->nremote_pts], &n) == 1) l->nremote_pts++;
+            s += 1;
+        }
+    }
+    if (strstr(sdp, "a=sendonly")) return "sendonly";
+    if (strstr(sdp, "a=inactive")) return "inactive";
+    if (strstr(sdp, "a=recvonly")) return "recvonly";
+    return "sendrecv";
+}
+
+/* The codec both sides use: the offerer's first payload type that is selected here. */
+static int pick_codec(inst_t *p, line_t *l)
+{
+    for (int r = 0; r < l->nremote_pts; r++)
+        for (int i = 0; i < NCODECS; i++)
+            if (p->codec_sel[i] && CODECS[p->codec_order[i]].pt == l->remote_pts[r]) return p->codec_order[i];
+    return -1;
+}
+
+/* ---------- calls ---------- */
+
+static void line_local_uri(inst_t *p, char *out) { local_uri(acc(p), out, MAXSTR); }
+
+static void post_line(inst_t *p, int type, int line)
+{
+    char lu[MAXSTR];
+    line_local_uri(p, lu);
+    post(p, type, p->lines[line].remote, lu, NULL, line, 0);
+}
+
+static void media_started(inst_t *p, int line)
+{
+    if (p->lines[line].media_started) return;
+    p->lines[line].media_started = 1;
+    post_line(p, EV_LOCAL_MEDIA_START, line);
+    post_line(p, EV_REMOTE_MEDIA_START, line);
+}
+
+static void media_end(inst_t *p, int line);
+
+/* Every end of a call: the line is Free with the answer that ended it. */
+static void end_line(inst_t *p, int line, int code, const char *text)
+{
+    line_t *l = &p->lines[line];
+    char remote[MAXSTR], lu[MAXSTR];
+    copystr(remote, l->remote, sizeof remote);
+    media_end(p, line);
+    int started = l->media_started;
+    clear_line(l);
+    l->code = code;
+    copystr(l->text, text, sizeof l->text);
+    line_local_uri(p, lu);
+    if (started) {
+        post(p, EV_LOCAL_MEDIA_STOP, remote, lu, NULL, line, 0);
+        post(p, EV_REMOTE_MEDIA_STOP, remote, lu, NULL, line, 0);
+    }
+    post(p, EV_TERMINATED, remote, lu, NULL, line, 0);
+}
+
+/* Where requests inside the dialog go: the outbound proxy, the first route, or the peer's contact. */
+static int dialog_dest(inst_t *p, line_t *l, dest_t *d)
+{
+    char first[MAXSTR];
+    if (acc(p)->outproxy[0]) return resolve_uri(p, acc(p)->outproxy, d);
+    if (l->routes[0]) { hdr_uri(l->routes + 7, first, sizeof first); return resolve_uri(p, first, d); }
+    return resolve_uri(p, l->target, d);
+}
+
+static void send_in_dialog(inst_t *p, line_t *l, const char *method, int cseq, const char *extra, const char *ctype, const char *body)
+{
+    dest_t d;
+    char branch[32], hdrs[4096];
+    if (dialog_dest(p, l, &d)) return;
+    random_token(branch, sizeof branch);
+    snprintf(hdrs, sizeof hdrs, "%s%s", l->routes, extra ? extra : "");
+    send_request(p, &d, method, l->target, branch, l->from_hdr, l->to_hdr, l->call_id, cseq, hdrs, ctype, body);
+    if (!strcmp(method, "INVITE")) copystr(l->invite_branch, branch, sizeof l->invite_branch);
+}
+
+static void accept_language(inst_t *p, char *out, size_t size)
+{
+    if (p->accept_language[0]) snprintf(out, size, "Accept-Language: %s\r\n", p->accept_language);
+    else out[0] = 0;
+}
+
+/* Sends the INVITE that starts an outgoing call on a Free line. */
+static int start_call(inst_t *p, int line, const char *uri)
+{
+    line_t *l = &p->lines[line];
+    char full[MAXSTR], sdp[2048], extra[SMALL];
+    dest_t d;
+    url_t u;
+    full_uri(uri, full, sizeof full);
+    if (parse_url(full, &u)) return fail(p, E_INVALIDARG, "'%s' is not a SIP URI", uri);
+    if (!has_selected(p)) return fail(p, E_FAIL, "No voice codec is selected");
+    if (resolve_uri(p, acc(p)->outproxy[0] ? acc(p)->outproxy : full, &d)) return fail(p, E_FAIL, "Can't resolve %s", u.host);
+    clear_line(l);
+    if (bind_rtp(p, l, line)) return fail(p, E_FAIL, "No free RTP port");
+    l->state = CS_OUTBOUND;
+    copystr(l->remote, full, sizeof l->remote);
+    copystr(l->ruri, full, sizeof l->ruri);
+    copystr(l->target, full, sizeof l->target);
+    random_token(l->call_id, sizeof l->call_id);
+    random_token(l->local_tag, sizeof l->local_tag);
+    account_t *a = acc(p);
+    snprintf(l->from_hdr, sizeof l->from_hdr, "%s%s%s<sip:%s@%s>;tag=%s", a->display[0] ? "\"" : "", a->display,
+        a->display[0] ? "\" " : "", a->user, a->regproxy, l->local_tag);
+    snprintf(l->to_hdr, sizeof l->to_hdr, "<%s>", full);
+    l->cseq = l->invite_cseq = 1;
+    make_sdp(p, l, &d, "sendrecv", sdp, sizeof sdp);
+    accept_language(p, extra, sizeof extra);
+    random_token(l->invite_branch, sizeof l->invite_branch);
+    send_request(p, &d, "INVITE", full, l->invite_branch, l->from_hdr, l->to_hdr, l->call_id, 1, extra, "application/sdp", sdp);
+    return S_OK;
+}
+
+static int first_free(inst_t *p)
+{
+    for (int i = 0; i < p->max_lines; i++) if (p->lines[i].state == CS_FREE) return i;
+    return -1;
+}
+
+int SIPSDK_Connect(inst_t *p, const char *uri)
+{
+    if (!p) return E_POINTER;
+    pthread_mutex_lock(&p->lock);
+    int r, line = p->lines[p->cur_line].state == CS_FREE ? p->cur_line : first_free(p);
+    if (!p->initialized) r = fail(p, E_NOTINITIALIZED, "The engine is not initialized");
+    else if (line < 0) r = fail(p, E_FAIL, "No line is free");
+    else if ((r = start_call(p, line, uri ? uri : "")) == S_OK) p->cur_line = line;
+    pthread_mutex_unlock(&p->lock);
+    return r;
+}
+
+/* Sends the ACK of a final answer to an INVITE: in the same transaction for an error, a new one for 2xx. */
+static void send_ack(inst_t *p, line_t *l, sipmsg_t *m, dest_t *src)
+{
+    char msg[4096], ruri[MAXSTR];
+    if (m->code < 300 && l) { send_in_dialog(p, l, "ACK", cseq_num(m), NULL, NULL, NULL); return; }
+    hdr_uri(hdr(m, "To"), ruri, sizeof ruri);
+    snprintf(msg, sizeof msg, "ACK %s SIP/2.0\r\nVia: %s\r\nMax-Forwards: 70\r\nFrom: %s\r\nTo: %s\r\nCall-ID: %s\r\nCSeq: %d ACK\r\nContent-Length: 0\r\n\r\n",
+        l && l->ruri[0] ? l->ruri : ruri, hdr(m, "Via"), hdr(m, "From"), hdr(m, "To"), hdr(m, "Call-ID"), cseq_num(m));
+    send_text(p, src, msg, 1);
+}
+
+/* Takes the dialog's route set and remote target from a message that sets up the dialog. */
+static void take_dialog(line_t *l, sipmsg_t *m, int reverse)
+{
+    char contact[MAXSTR];
+    hdr_uri(hdr(m, "Contact"), contact, sizeof contact);
+    if (contact[0]) copystr(l->target, contact, sizeof l->target);
+    l->routes[0] = 0;
+    for (int i = 0; i < m->nh; i++) {
+        int h = reverse ? m->nh - 1 - i : i;
+        if (strcasecmp(m->hname[h], "Record-Route")) continue;
+        snprintf(l->routes + strlen(l->routes), sizeof l->routes - strlen(l->routes), "Route: %s\r\n", m->hval[h]);
+    }
+}
+
+static void on_invite_response(inst_t *p, int line, sipmsg_t *m, dest_t *src)
+{
+    line_t *l = &p->lines[line];
+    if (m->code < 200) {
+        if ((m->code == 180 || m->code == 183) && l->state == CS_OUTBOUND) post_line(p, EV_ALERTING, line);
+        return;
+    }
+    if (cseq_num(m) != l->invite_cseq) { if (m->code < 300) send_ack(p, l, m, src); return; }
+    if (m->code >= 300) send_ack(p, l, m, src);
+    if (l->state == CS_OUTBOUND) {
+        if (m->code < 300) {
+            snprintf(l->to_hdr, sizeof l->to_hdr, "%s", hdr(m, "To"));
+            take_dialog(l, m, 1);
+            send_ack(p, l, m, src);
+            read_sdp(l, m->body);
+            l->codec = pick_codec(p, l);
+            l->state = CS_CONNECTED;
+            l->code = m->code;
+            copystr(l->text, m->reason, sizeof l->text);
+            post_line(p, EV_CONNECTED, line);
+            media_started(p, line);
+        } else if (m->code < 400 && !l->redirected && hdr(m, "Contact")[0]) {
+            char contact[MAXSTR], sdp[2048], extra[SMALL];
+            dest_t d;
+            hdr_uri(hdr(m, "Contact"), contact, sizeof contact);
+            l->redirected = 1;
+            copystr(l->ruri, contact, sizeof l->ruri);
+            copystr(l->target, contact, sizeof l->target);
+            if (resolve_uri(p, acc(p)->outproxy[0] ? acc(p)->outproxy : contact, &d)) { end_line(p, line, m->code, m->reason); return; }
+            l->invite_cseq = ++l->cseq;
+            make_sdp(p, l, &d, "sendrecv", sdp, sizeof sdp);
+            accept_language(p, extra, sizeof extra);
+            random_token(l->invite_branch, sizeof l->invite_branch);
+            send_request(p, &d, "INVITE", contact, l->invite_branch, l->from_hdr, l->to_hdr, l->call_id, l->cseq, extra, "application/sdp", sdp);
+        } else end_line(p, line, m->code, m->reason);
+        return;
+    }
+    /* the answer to a re-INVITE for hold or unhold */
+    if (m->code < 300) {
+        send_ack(p, l, m, src);
+        if (l->pending == PEND_HOLD) { l->state = CS_LOCALHELD; post_line(p, EV_HOLD, line); }
+        else if (l->pending == PEND_UNHOLD) { l->state = CS_CONNECTED; post_line(p, EV_CONNECTED, line); }
+    }
+    l->pending = PEND_NONE;
+}
+
+static int current_line(inst_t *p, line_t **l)
+{
+    if (!p->initialized) return fail(p, E_NOTINITIALIZED, "The engine is not initialized");
+    *l = &p->lines[p->cur_line];
+    return S_OK;
+}
+
+static int connected(line_t *l)
+{
+    return l->state == CS_CONNECTED || l->state == CS_CONFERENCED || l->state == CS_LOCALHELD || l->state == CS_REMOTEHELD;
+}
+
+int SIPSDK_Disconnect(inst_t *p)
+{
+    line_t *l = NULL;
+    if (!p) return E_POINTER;
+    pthread_mutex_lock(&p->lock);
+    int r = current_line(p, &l);
+    if (r) {}
+    else if (l->state == CS_FREE) r = fail(p, E_FAIL, "Line %d has no call", p->cur_line);
+    else if (l->state == CS_OUTBOUND) {
+        dest_t d;
+        char msg[4096], ip[64];
+        if (!resolve_uri(p, acc(p)->outproxy[0] ? acc(p)->outproxy : l->ruri, &d)) {
+            local_ip_for(p, &d, ip);
+            snprintf(msg, sizeof msg, "CANCEL %s SIP/2.0\r\nVia: SIP/2.0/%s %s:%d;branch=z9hG4bK%s;rport\r\nMax-Forwards: 70\r\nFrom: %s\r\nTo: <%s>\r\n"
+                "Call-ID: %s\r\nCSeq: %d CANCEL\r\nContent-Length: 0\r\n\r\n", l->ruri, transport(p), ip, sip_port(p), l->invite_branch,
+                l->from_hdr, l->ruri, l->call_id, l->invite_cseq);
+            send_text(p, &d, msg, 1);
+        }
+        end_line(p, p->cur_line, 487, "Request Terminated");
+    } else if (l->state == CS_INBOUND) {
+        send_response(p, l->invite, &l->invite_src, 603, "Decline", l->local_tag, NULL, NULL, NULL);
+        end_line(p, p->cur_line, 603, "Decline");
+    } else {
+        send_in_dialog(p, l, "BYE", ++l->cseq, NULL, NULL, NULL);
+        end_line(p, p->cur_line, 200, "OK");
+    }
+    pthread_mutex_unlock(&p->lock);
+    return r;
+}
+
+int SIPSDK_AcceptCall(inst_t *p)
+{
+    line_t *l = NULL;
+    if (!p) return E_POINTER;
+    pthread_mutex_lock(&p->lock);
+    int r = current_line(p, &l);
+    if (r) {}
+    else if (l->state != CS_INBOUND) r = fail(p, E_FAIL, "Line %d has no incoming call", p->cur_line);
+    else {
+        char sdp[2048];
+        make_sdp(p, l, &l->invite_src, "sendrecv", sdp, sizeof sdp);
+        send_response(p, l->invite, &l->invite_src, 200, "OK", l->local_tag, NULL, "application/sdp", sdp);
+        l->state = CS_CONNECTED;
+        l->code = 200;
+        copystr(l->text, "OK", sizeof l->text);
+        post_line(p, EV_CONNECTED, p->cur_line);
+        media_started(p, p->cur_line);
+    }
+    pthread_mutex_unlock(&p->lock);
+    return r;
+}
+
+static int reinvite(inst_t *p, int hold)
+{
+    line_t *l = NULL;
+    if (!p) return E_POINTER;
+    pthread_mutex_lock(&p->lock);
+    int r = current_line(p, &l);
+    if (r) {}
+    else if (hold ? l->state != CS_CONNECTED && l->state != CS_CONFERENCED : l->state != CS_LOCALHELD && l->state != CS_REMOTEHELD)
+        r = fail(p, E_FAIL, hold ? "Line %d has no connected call" : "Line %d is not on hold", p->cur_line);
+    else {
+        char sdp[2048];
+        dest_t d;
+        if (dialog_dest(p, l, &d)) r = fail(p, E_FAIL, "Can't reach the other party");
+        else {
+            make_sdp(p, l, &d, hold ? "sendonly" : "sendrecv", sdp, sizeof sdp);
+            l->pending = hold ? PEND_HOLD : PEND_UNHOLD;
+            l->invite_cseq = ++l->cseq;
+            send_in_dialog(p, l, "INVITE", l->cseq, NULL, "application/sdp", sdp);
+        }
+    }
+    pthread_mutex_unlock(&p->lock);
+    return r;
+}
+
+int SIPSDK_Hold(inst_t *p) { return reinvite(p, 1); }
+int SIPSDK_Unhold(inst_t *p) { return reinvite(p, 0); }
+
+int SIPSDK_SendDTMF(inst_t *p, const char *digit)
+{
+    line_t *l = NULL;
+    if (!p) return E_POINTER;
+    if (!digit || strlen(digit) != 1 || !strchr("0123456789*#ABCDabcd!", digit[0])) return fail(p, E_INVALIDARG, "'%s' is not a DTMF signal", digit ? digit : "");
+    pthread_mutex_lock(&p->lock);
+    int r = current_line(p, &l);
+    if (!r && !connected(l)) r = fail(p, E_FAIL, "Line %d has no connected call", p->cur_line);
+    if (!r) {
+        char body[64];
+        snprintf(body, sizeof body, "Signal=%c\r\nDuration=160\r\n", toupper((unsigned char)digit[0]));
+        send_in_dialog(p, l, "INFO", ++l->cseq, NULL, "application/dtmf-relay", body);
+    }
+    pthread_mutex_unlock(&p->lock);
+    return r;
+}
+
+int SIPSDK_TransferCall(inst_t *p, const char *uri)
+{
+    line_t *l = NULL;
+    char full[MAXSTR], extra[2 * MAXSTR];
+    url_t u;
+    if (!p) return E_POINTER;
+    full_uri(uri ? uri : "", full, sizeof full);
+    if (parse_url(full, &u)) return fail(p, E_INVALIDARG, "'%s' is not a SIP URI", uri ? uri : "");
+    pthread_mutex_lock(&p->lock);
+    int r = current_line(p, &l);
+    if (!r && !connected(l)) r = fail(p, E_FAIL, "Line %d has no connected call", p->cur_line);
+    if (!r) {
+        snprintf(extra, sizeof extra, "Refer-To: <%s>\r\nReferred-By: <sip:%s@%s>\r\n", full, acc(p)->user, acc(p)->regproxy);
+        l->refer_cseq = ++l->cseq;
+        send_in_dialog(p, l, "REFER", l->cseq, extra, NULL, NULL);
+    }
+    pthread_mutex_unlock(&p->lock);
+    return r;
+}
+
+static void on_refer_response(inst_t *p, int line, sipmsg_t *m)
+{
+    line_t *l = &p->lines[line];
+    char lu[MAXSTR];
+    if (m->code < 200 || cseq_num(m) != l->refer_cseq) return;
+    l->refer_cseq = 0;
+    line_local_uri(p, lu);
+    if (m->code < 300) {
+        post(p, EV_REDIRECT_OK, lu, NULL, NULL, line, 0);
+        send_in_dialog(p, l, "BYE", ++l->cseq, NULL, NULL, NULL);
+        end_line(p, line, 200, "OK");
+    } else post(p, EV_REDIRECT_FAIL, lu, NULL, NULL, line, 0);
+}
+
+int SIPSDK_RedirectCall(inst_t *p, int line)
+{
+    line_t *l = NULL;
+    char lu[MAXSTR];
+    if (!p) return E_POINTER;
+    if (check_line(p, line)) return E_INVALIDARG;
+    pthread_mutex_lock(&p->lock);
+    int r = current_line(p, &l);
+    if (!r) {
+        line_local_uri(p, lu);
+        if (line != p->cur_line && l->state != CS_FREE && p->lines[line].state == CS_FREE) {
+            clear_line(&p->lines[line]);
+            p->lines[line] = *l;
+            memset(l, 0, sizeof *l);
+            clear_line(l);
+            p->cur_line = line;
+            post(p, EV_REDIRECT_OK, lu, NULL, NULL, line, 0);
+        } else post(p, EV_REDIRECT_FAIL, lu, NULL, NULL, p->cur_line, 0);
+    }
+    pthread_mutex_unlock(&p->lock);
+    return r;
+}
+
+int SIPSDK_ConferenceJoin(inst_t *p)
+{
+    line_t *l = NULL;
+    if (!p) return E_POINTER;
+    pthread_mutex_lock(&p->lock);
+    int r = current_line(p, &l);
+    if (!r && (!connected(l) || l->state == CS_CONFERENCED)) r = fail(p, E_FAIL, "Line %d has no connected or held call", p->cur_line);
+    if (!r) l->state = CS_CONFERENCED;
+    pthread_mutex_unlock(&p->lock);
+    return r;
+}
+
+int SIPSDK_ConferenceRemove(inst_t *p)
+{
+    line_t *l = NULL;
+    if (!p) return E_POINTER;
+    pthread_mutex_lock(&p->lock);
+    int r = current_line(p, &l);
+    if (!r && l->state != CS_CONFERENCED) r = fail(p, E_FAIL, "Line %d is not in the conference", p->cur_line);
+    if (!r) l->state = CS_CONNECTED;
+    pthread_mutex_unlock(&p->lock);
+    return r;
+}
+
+/* ---------- pager ---------- */
+
+static pager_t *send_message(inst_t *p, const char *uri, const char *text, const char *subject, int sync, int *r)
+{
+    char full[MAXSTR], from[MAXSTR], to[MAXSTR], tag[32], branch[32], extra[2 * SMALL], lang[SMALL];
+    dest_t d;
+    url_t u;
+    if (!p->initialized) { *r = fail(p, E_NOTINITIALIZED, "The engine is not initialized"); return NULL; }
+    full_uri(uri ? uri : "", full, sizeof full);
+    if (parse_url(full, &u)) { *r = fail(p, E_INVALIDARG, "'%s' is not a SIP URI", uri ? uri : ""); return NULL; }
+    if (resolve_uri(p, acc(p)->outproxy[0] ? acc(p)->outproxy : full, &d)) { *r = fail(p, E_FAIL, "Can't resolve %s", u.host); return NULL; }
+    pager_t *g = calloc(1, sizeof *g);
+    random_token(g->call_id, sizeof g->call_id);
+    copystr(g->uri, uri, sizeof g->uri);
+    g->text = strdup(text ? text : "");
+    g->sync = sync;
+    g->sent = now_s();
+    g->next = p->pagers;
+    p->pagers = g;
+    random_token(tag, sizeof tag);
+    random_token(branch, sizeof branch);
+    snprintf(from, sizeof from, "<sip:%s@%s>;tag=%s", acc(p)->user, acc(p)->regproxy, tag);
+    snprintf(to, sizeof to, "<%s>", full);
+    accept_language(p, lang, sizeof lang);
+    snprintf(extra, sizeof extra, "Subject: %s\r\n%s", subject ? subject : "", lang);
+    send_request(p, &d, "MESSAGE", full, branch, from, to, g->call_id, 1, extra, "text/plain", g->text);
+    *r = S_OK;
+    return g;
+}
+
+static void pager_done(inst_t *p, pager_t *g, int code, const char *reason)
+{
+    g->done = 1;
+    g->code = code;
+    copystr(g->reason, reason, sizeof g->reason);
+    if (!g->sync) post(p, EV_PAGER_RESULT, g->uri, g->text, reason, code, 0);
+    pthread_cond_broadcast(&p->cond);
+}
+
+static void free_pager(inst_t *p, pager_t *g)
+{
+    for (pager_t **q = &p->pagers; *q; q = &(*q)->next)
+        if (*q == g) { *q = g->next; break; }
+    free(g->text);
+    free(g);
+}
+
+int SIPSDK_PostPagerMessage(inst_t *p, const char *uri, const char *text, const char *subject)
+{
+    int r;
+    if (!p) return E_POINTER;
+    LOCKED(p, send_message(p, uri, text, subject, 0, &r));
+    return r;
+}
+
+int SIPSDK_SendPagerMessage(inst_t *p, const char *uri, const char *text, const char *subject, char *out)
+{
+    int r;
+    if (!p) return E_POINTER;
+    pthread_mutex_lock(&p->lock);
+    pager_t *g = send_message(p, uri, text, subject, 1, &r);
+    if (g) {
+        struct timespec until;
+        clock_gettime(CLOCK_REALTIME, &until);
+        until.tv_sec += 7;
+        while (!g->done && pthread_cond_timedwait(&p->cond, &p->lock, &until) == 0) {}
+        if (!g->done) pager_done(p, g, 408, "Request Timeout");
+        char answer[MAXSTR];
+        snprintf(answer, sizeof answer, "%d %s", g->code, g->reason);
+        out_str(out, answer);
+        free_pager(p, g);
+    }
+    pthread_mutex_unlock(&p->lock);
+    return r;
+}
+
+/* ---------- requests and responses received ---------- */
+
+static int line_of(inst_t *p, const char *call_id)
+{
+    for (int i = 0; i < p->max_lines; i++)
+        if (p->lines[i].state != CS_FREE && !strcmp(p->lines[i].call_id, call_id)) return i;
+    return -1;
+}
+
+static int dtmf_code(const char *signal)
+{
+    const char *keys = "0123456789*#ABCD!";
+    while (isspace((unsigned char)*signal)) signal++;
+    if (isdigit((unsigned char)signal[0]) && isdigit((unsigned char)signal[1])) return atoi(signal);
+    const char *k = strchr(keys, toupper((unsigned char)signal[0]));
+    return k && *signal ? (int)(k - keys) : -1;
+}
+
+static void on_new_invite(inst_t *p, sipmsg_t *m, dest_t *src)
+{
+    char tag[64], from[MAXSTR], fwd[MAXSTR + 16];
+    int line = first_free(p);
+    random_token(tag, sizeof tag);
+    if (p->dnd || line < 0) { send_response(p, m, src, 486, "Busy Here", tag, NULL, NULL, NULL); return; }
+    if (p->forward_uri[0]) {
+        full_uri(p->forward_uri, from, sizeof from);
+        snprintf(fwd, sizeof fwd, "Contact: <%s>\r\n", from);
+        send_response(p, m, src, 302, "Moved Temporarily", tag, fwd, NULL, NULL);
+        return;
+    }
+    line_t *l = &p->lines[line];
+    clear_line(l);
+    read_sdp(l, m->body);
+    l->codec = pick_codec(p, l);
+    if (l->codec < 0 || bind_rtp(p, l, line)) {
+        clear_line(l);
+        send_response(p, m, src, 488, "Not Acceptable Here", tag, NULL, NULL, NULL);
+        return;
+    }
+    l->state = CS_INBOUND;
+    hdr_uri(hdr(m, "From"), from, sizeof from);
+    copystr(l->remote, from, sizeof l->remote);
+    copystr(l->call_id, hdr(m, "Call-ID"), sizeof l->call_id);
+    copystr(l->local_tag, tag, sizeof l->local_tag);
+    snprintf(l->from_hdr, sizeof l->from_hdr, "%s;tag=%s", hdr(m, "To"), tag);
+    copystr(l->to_hdr, hdr(m, "From"), sizeof l->to_hdr);
+    take_dialog(l, m, 0);
+    l->invite = malloc(sizeof *m);
+    memcpy(l->invite, m, sizeof *m);
+    /* the copy's header pointers must point into its own buffer */
+    for (int h = 0; h < m->nh; h++) {
+        l->invite->hname[h] = m->hname[h] >= m->buf && m->hname[h] < m->buf + sizeof m->buf ? l->invite->buf + (m->hname[h] - m->buf) : m->hname[h];
+        l->invite->hval[h] = l->invite->buf + (m->hval[h] - m->buf);
+    }
+    l->invite->body = l->invite->buf + (m->body - m->buf);
+    l->invite_src = *src;
+    send_response(p, m, src, 180, "Ringing", tag, NULL, NULL, NULL);
+    post_line(p, EV_CONNECTING, line);
+}
+
+static void on_request(inst_t *p, sipmsg_t *m, dest_t *src)
+{
+    int line = line_of(p, hdr(m, "Call-ID"));
+    line_t *l = line >= 0 ? &p->lines[line] : NULL;
+    char lu[MAXSTR], from[MAXSTR];
+    line_local_uri(p, lu);
+    hdr_uri(hdr(m, "From"), from, sizeof from);
+    if (!strcmp(m->method, "INVITE")) {
+        if (!l) { on_new_invite(p, m, src); return; }
+        const char *dir = read_sdp(l, m->body);
+        char sdp[2048];
+        const char *answer = !strcmp(dir, "sendonly") ? "recvonly" : !strcmp(dir, "inactive") ? "inactive" : "sendrecv";
+        make_sdp(p, l, src, answer, sdp, sizeof sdp);
+        send_response(p, m, src, 200, "OK", l->local_tag, NULL, "application/sdp", sdp);
+        if (strcmp(dir, "sendrecv")) { l->state = CS_REMOTEHELD; post_line(p, EV_REMOTE_HOLD, line); }
+        else { l->state = CS_CONNECTED; post_line(p, EV_CONNECTED, line); }
+    } else if (!strcmp(m->method, "ACK")) {
+    } else if (!strcmp(m->method, "BYE")) {
+        send_response(p, m, src, l ? 200 : 481, l ? "OK" : "Call/Transaction Does Not Exist", NULL, NULL, NULL, NULL);
+        if (l) end_line(p, line, 200, "OK");
+    } else if (!strcmp(m->method, "CANCEL")) {
+        send_response(p, m, src, l ? 200 : 481, l ? "OK" : "Call/Transaction Does Not Exist", NULL, NULL, NULL, NULL);
+        if (l && l->state == CS_INBOUND) {
+            send_response(p, l->invite, &l->invite_src, 487, "Request Terminated", l->local_tag, NULL, NULL, NULL);
+            end_line(p, line, 487, "Request Terminated");
+        }
+    } else if (!strcmp(m->method, "INFO")) {
+        send_response(p, m, src, l ? 200 : 481, l ? "OK" : "Call/Transaction Does Not Exist", NULL, NULL, NULL, NULL);
+        const char *signal = strcasestr(m->body, "Signal=");
+        if (l && signal && dtmf_code(signal + 7) >= 0) post(p, EV_DTMF, l->remote, lu, NULL, line, dtmf_code(signal + 7));
+    } else if (!strcmp(m->method, "MESSAGE")) {
+        send_response(p, m, src, 200, "OK", NULL, NULL, NULL, NULL);
+        post(p, EV_PIM, from, hdr(m, "Subject"), m->body, 0, 0);
+    } else if (!strcmp(m->method, "REFER")) {
+        char target[MAXSTR];
+        hdr_uri(hdr(m, "Refer-To"), target, sizeof target);
+        int free_line = first_free(p);
+        int ok = l && target[0] && free_line >= 0;
+        send_response(p, m, src, ok ? 202 : 603, ok ? "Accepted" : "Decline", NULL, NULL, NULL, NULL);
+        if (ok) start_call(p, free_line, target);
+    } else if (!strcmp(m->method, "OPTIONS") || !strcmp(m->method, "NOTIFY")) {
+        send_response(p, m, src, 200, "OK", NULL, NULL, NULL, NULL);
+    } else send_response(p, m, src, 405, "Method Not Allowed", NULL, NULL, NULL, NULL);
+}
+
+static void on_response(inst_t *p, sipmsg_t *m, dest_t *src)
+{
+    const char *call_id = hdr(m, "Call-ID"), *method = cseq_method(m);
+    if (!strcmp(call_id, p->reg_call_id) && !strcmp(method, "REGISTER")) { on_register_response(p, m); return; }
+    for (pager_t *g = p->pagers; g; g = g->next)
+        if (!strcmp(g->call_id, call_id) && m->code >= 200 && !g->done) {
+            pager_done(p, g, m->code, m->reason);
+            if (!g->sync) free_pager(p, g);
+            return;
+        }
+    int line = line_of(p, call_id);
+    if (!strcmp(method, "INVITE")) {
+        if (line >= 0) on_invite_response(p, line, m, src);
+        else if (m->code >= 300) send_ack(p, NULL, m, src);
+    } else if (line >= 0 && !strcmp(method, "REFER")) on_refer_response(p, line, m);
+}
+
+static void on_packet(inst_t *p, char *data, int len, dest_t *src)
+{
+    sipmsg_t *m;
+    if (len >= 20 && (data[0] == 0x00 || data[0] == 0x01)) { on_stun(p, (unsigned char *)data, len); return; }
+    if (len < 8 || !isalpha((unsigned char)data[0])) return; /* keep-alive */
+    m = malloc(sizeof *m);
+    if (!parse_msg(data, len, m)) {
+        char *text = strndup(data, len);
+        log_msg(p, "Received from", text, src);
+        post(p, m->is_req ? EV_IN_REQ : EV_IN_RESP, text, inet_ntoa(src->sa.sin_addr), NULL, ntohs(src->sa.sin_port), 0);
+        free(text);
+        if (m->is_req) on_request(p, m, src); else on_response(p, m, src);
+    }
+    free(m);
+}
+
+/* Takes whole messages out of a TCP connection's buffer. */
+static void on_tcp_data(inst_t *p, conn_t *c)
+{
+    for (;;) {
+        c->buf[c->len] = 0;
+        char *end = strstr(c->buf, "\r\n\r\n");
+        if (!end) {
+            int skip = 0;
+            while (skip < c->len && (c->buf[skip] == '\r' || c->buf[skip] == '\n')) skip++;
+            if (skip) { memmove(c->buf, c->buf + skip, c->len - skip); c->len -= skip; }
+            return;
+        }
+        const char *cl = strcasestr(c->buf, "\nContent-Length:");
+        if (!cl) cl = strcasestr(c->buf, "\nl:");
+        int body = cl && cl < end ? atoi(strchr(cl, ':') + 1) : 0;
+        int total = (int)(end - c->buf) + 4 + body;
+        if (total > c->len) return;
+        dest_t src = { c->sa, 1 };
+        on_packet(p, c->buf, total, &src);
+        memmove(c->buf, c->buf + total, c->len - total);
+        c->len -= total;
+    }
+}
+
+/* ---------- the engine thread ---------- */
+
+static void media_tick(inst_t *p, double now);
+static void on_rtp(inst_t *p, int line);
+
+static void timers(inst_t *p, double now)
+{
+    if (p->reg_sent && now - p->reg_sent > 5) {
+        char uri[MAXSTR];
+        p->reg_sent = 0;
+        p->reg_code = 408;
+        copystr(p->reg_text, "Request Timeout", sizeof p->reg_text);
+        local_uri(&p->accounts[p->reg_account < p->naccounts ? p->reg_account : 0], uri, sizeof uri);
+        post(p, EV_REGISTER_FAILED, uri, NULL, NULL, CAUSE_TIMEOUT, 0);
+    }
+    if (p->reg_refresh && now >= p->reg_refresh && p->reg_account < p->naccounts) {
+        p->reg_refresh = 0;
+        p->reg_auth_tried = 0;
+        send_register(p, NULL);
+    }
+    if (p->nat_keepalive > 0 && now >= p->keepalive_next) {
+        dest_t d;
+        p->keepalive_next = now + p->nat_keepalive;
+        if (acc(p)->regproxy[0] && !resolve_uri(p, acc(p)->regproxy, &d)) {
+            if (p->udp_fd >= 0) { if (sendto(p->udp_fd, "\r\n\r\n", 4, 0, (struct sockaddr *)&d.sa, sizeof d.sa) < 0) {} }
+            else { int c = conn_for(p, &d); if (c >= 0 && write(p->conns[c].fd, "\r\n\r\n", 4) < 0) {} }
+        }
+    }
+    if (p->stun_sent && now - p->stun_sent > 3) { p->stun_sent = 0; post(p, EV_STUN_FAIL, NULL, NULL, NULL, 0, 0); }
+    for (pager_t *g = p->pagers, *n; g; g = n) {
+        n = g->next;
+        if (!g->done && now - g->sent > 5) { pager_done(p, g, 408, "Request Timeout"); if (!g->sync) free_pager(p, g); }
+    }
+    media_tick(p, now);
+}
 
 static void *engine_thread(void *arg)
 {
     inst_t *p = arg;
+    static char buf[65536];
     for (;;) {
-        struct pollfd fds[1] = { { p->wake[0], POLLIN, 0 } };
-        poll(fds, 1, 20);
-        if (fds[0].revents & POLLIN) { char buf[64]; if (read(p->wake[0], buf, sizeof buf) < 0) {} }
+        struct pollfd fds[4 + MAXCONN + 64];
+        int kind[4 + MAXCONN + 64], n = 0;
         pthread_mutex_lock(&p->lock);
+        fds[n] = (struct pollfd){ p->wake[0], POLLIN, 0 }; kind[n++] = -1;
+        if (p->udp_fd >= 0) { fds[n] = (struct pollfd){ p->udp_fd, POLLIN, 0 }; kind[n++] = -2; }
+        if (p->tcp_fd >= 0) { fds[n] = (struct pollfd){ p->tcp_fd, POLLIN, 0 }; kind[n++] = -3; }
+        for (int i = 0; i < MAXCONN; i++) if (p->conns[i].fd > 0) { fds[n] = (struct pollfd){ p->conns[i].fd, POLLIN, 0 }; kind[n++] = 1000 + i; }
+        for (int i = 0; i < p->max_lines && n < (int)(sizeof fds / sizeof *fds); i++)
+            if (p->lines[i].rtp_fd >= 0) { fds[n] = (struct pollfd){ p->lines[i].rtp_fd, POLLIN, 0 }; kind[n++] = i; }
+        pthread_mutex_unlock(&p->lock);
+        poll(fds, n, 5);
+        pthread_mutex_lock(&p->lock);
+        for (int i = 0; i < n; i++) {
+            if (!(fds[i].revents & (POLLIN | POLLHUP | POLLERR))) continue;
+            if (kind[i] == -1) { if (read(p->wake[0], buf, sizeof buf) < 0) {} }
+            else if (kind[i] == -2) {
+                struct sockaddr_in from;
+                socklen_t fl = sizeof from;
+                int len = recvfrom(p->udp_fd, buf, sizeof buf - 1, 0, (struct sockaddr *)&from, &fl);
+                dest_t src = { from, 0 };
+                if (len > 0) on_packet(p, buf, len, &src);
+            } else if (kind[i] == -3) {
+                struct sockaddr_in from;
+                socklen_t fl = sizeof from;
+                int fd = accept(p->tcp_fd, (struct sockaddr *)&from, &fl), c;
+                for (c = 0; c < MAXCONN && p->conns[c].fd > 0; c++) {}
+                if (fd >= 0 && c < MAXCONN) { p->conns[c].fd = fd; p->conns[c].sa = from; p->conns[c].len = 0; }
+                else if (fd >= 0) close(fd);
+            } else if (kind[i] >= 1000) {
+                conn_t *c = &p->conns[kind[i] - 1000];
+                int len = c->fd > 0 ? read(c->fd, c->buf + c->len, sizeof c->buf - 1 - c->len) : 0;
+                if (len <= 0) { if (c->fd > 0) close(c->fd); c->fd = 0; c->len = 0; }
+                else { c->len += len; on_tcp_data(p, c); }
+            } else if (p->lines[kind[i]].rtp_fd == fds[i].fd) on_rtp(p, kind[i]);
+        }
+        timers(p, now_s());
         int stop = p->stop;
         event_t *ev = take_events(p);
         pthread_mutex_unlock(&p->lock);
@@ -753,7 +1951,7 @@ static int bind_socket(int type, const char *ip, int port)
     int one = 1, fd = socket(AF_INET, type, 0);
     if (fd < 0) return -1;
     if (ip && *ip && inet_pton(AF_INET, ip, &a.sin_addr) != 1) { close(fd); errno = EINVAL; return -1; }
-    setsockopt(fd, SOL_SOCKET, SO_REUSEADDR, &one, sizeof one);
+    if (type == SOCK_STREAM) setsockopt(fd, SOL_SOCKET, SO_REUSEADDR, &one, sizeof one);
     if (bind(fd, (struct sockaddr *)&a, sizeof a) || (type == SOCK_STREAM && listen(fd, 8))) {
         int e = errno; close(fd); errno = e; return -1;
     }
@@ -765,6 +1963,7 @@ int SIPSDK_Initialize(inst_t *p, const char *ip)
 {
     if (!p) return E_POINTER;
     if (p->initialized) return fail(p, E_FAIL, "Already initialized");
+    copystr(p->listen_ip, ip, sizeof p->listen_ip);
     if (p->udp_port != -1 && (p->udp_fd = bind_socket(SOCK_DGRAM, ip, p->udp_port)) < 0)
         return fail(p, E_FAIL, "Can't bind UDP port %d on '%s': %s", p->udp_port, ip ? ip : "", strerror(errno));
     if (p->tcp_port != -1 && (p->tcp_fd = bind_socket(SOCK_STREAM, ip, p->tcp_port)) < 0) {
@@ -779,6 +1978,7 @@ int SIPSDK_Initialize(inst_t *p, const char *ip)
     p->stop = 0;
     p->initialized = 1;
     free_lines(p);
+    if (p->stun_enabled) send_stun(p);
     pthread_mutex_unlock(&p->lock);
     pthread_create(&p->thread, NULL, engine_thread, p);
     return S_OK;
@@ -788,6 +1988,8 @@ int SIPSDK_Shutdown(inst_t *p)
 {
     if (!p) return E_POINTER;
     if (!p->initialized) return S_OK;
+    for (int i = 0; i < p->max_lines; i++)
+        if (p->lines[i].state != CS_FREE) { SIPSDK_SetPhoneLine(p, i); SIPSDK_Disconnect(p); }
     pthread_mutex_lock(&p->lock);
     p->stop = 1;
     pthread_mutex_unlock(&p->lock);
@@ -795,65 +1997,31 @@ int SIPSDK_Shutdown(inst_t *p)
     pthread_mutex_lock(&p->lock);
     if (p->udp_fd >= 0) close(p->udp_fd);
     if (p->tcp_fd >= 0) close(p->tcp_fd);
+    for (int i = 0; i < MAXCONN; i++) if (p->conns[i].fd > 0) close(p->conns[i].fd);
+    memset(p->conns, 0, sizeof p->conns);
     close(p->wake[0]);
     close(p->wake[1]);
     p->udp_fd = p->tcp_fd = p->wake[0] = p->wake[1] = -1;
     p->initialized = 0;
+    p->reg_sent = p->reg_refresh = p->stun_sent = 0;
+    while (p->pagers) free_pager(p, p->pagers);
     free_lines(p);
     pthread_mutex_unlock(&p->lock);
     return S_OK;
 }
 
-/* ---------- keep-alive, STUN and TURN ---------- */
+/* ---------- media ---------- */
 
-int SIPSDK_EnableKeepAlive(inst_t *p, int seconds)
+static void media_end(inst_t *p, int line) { (void)p; (void)line; }
+static void media_tick(inst_t *p, double now) { (void)p; (void)now; }
+
+static void on_rtp(inst_t *p, int line)
 {
-    if (!p) return E_POINTER;
-    if (seconds <= 0) return fail(p, E_INVALIDARG, "The keep-alive interval must be positive");
-    LOCKED(p, p->nat_keepalive = seconds);
-    return S_OK;
+    char buf[2048];
+    if (recv(p->lines[line].rtp_fd, buf, sizeof buf, 0) < 0) {}
 }
-
-int SIPSDK_DisableKeepAlive(inst_t *p) { LOCKED(p, p->nat_keepalive = 0); return S_OK; }
-
-int SIPSDK_EnableSTUN(inst_t *p, const char *server, int port)
-{
-    if (!p) return E_POINTER;
-    if (!server || !*server || port <= 0 || port > 65535) return fail(p, E_INVALIDARG, "A STUN server and port are needed");
-    LOCKED(p, copystr(p->stun_server, server, sizeof p->stun_server); p->stun_port = port; p->stun_enabled = 1);
-    return S_OK;
-}
-
-int SIPSDK_DisableSTUN(inst_t *p) { LOCKED(p, p->stun_enabled = 0); return S_OK; }
-
-int SIPSDK_EnableTURN(inst_t *p, const char *server, int port, const char *user, const char *password)
-{
-    if (!p) return E_POINTER;
-    if (!server || !*server || port <= 0 || port > 65535) return fail(p, E_INVALIDARG, "A TURN server and port are needed");
-    LOCKED(p, copystr(p->turn_server, server, sizeof p->turn_server); p->turn_port = port;
-           copystr(p->turn_user, user, sizeof p->turn_user); copystr(p->turn_password, password, sizeof p->turn_password));
-    return S_OK;
-}
-
-int SIPSDK_DisableTURN(inst_t *p) { LOCKED(p, p->turn_server[0] = 0); return S_OK; }
-
-/* ---------- entry points that later parts of the engine bring ---------- */
 
 #define NOT_YET(decl) int decl { if (!p) return E_POINTER; return fail(p, E_FAIL, "Not available in this engine stand-in yet"); }
-NOT_YET(SIPSDK_Register(inst_t *p))
-NOT_YET(SIPSDK_UnRegister(inst_t *p))
-NOT_YET(SIPSDK_Connect(inst_t *p, const char *uri))
-NOT_YET(SIPSDK_Disconnect(inst_t *p))
-NOT_YET(SIPSDK_AcceptCall(inst_t *p))
-NOT_YET(SIPSDK_TransferCall(inst_t *p, const char *uri))
-NOT_YET(SIPSDK_RedirectCall(inst_t *p, int line))
-NOT_YET(SIPSDK_Hold(inst_t *p))
-NOT_YET(SIPSDK_Unhold(inst_t *p))
-NOT_YET(SIPSDK_SendDTMF(inst_t *p, const char *digit))
-NOT_YET(SIPSDK_ConferenceJoin(inst_t *p))
-NOT_YET(SIPSDK_ConferenceRemove(inst_t *p))
-NOT_YET(SIPSDK_PostPagerMessage(inst_t *p, const char *uri, const char *text, const char *subject))
-NOT_YET(SIPSDK_SendPagerMessage(inst_t *p, const char *uri, const char *text, const char *subject, char *out))
 NOT_YET(SIPSDK_StartPlaying(inst_t *p, const char *file))
 NOT_YET(SIPSDK_StartPlayingAtLine(inst_t *p, const char *file, int line))
 NOT_YET(SIPSDK_StopPlaying(inst_t *p))
