@@ -1,5 +1,9 @@
 using System;
 using System.IO;
+using System.Net;
+using System.Net.Sockets;
+using System.Text;
+using System.Threading.Tasks;
 using System.Windows.Forms;
 using selvorix.SipSdkLibrary;
 using Xunit;
@@ -110,6 +114,36 @@ namespace selvorix.SipSdkLibrary.Tests
 			}
 			Assert.Contains("127.0.0.1", addresses);
 			Assert.Equal("lo", sdk.GetNetworkAdapter(addresses.IndexOf("127.0.0.1")));
+		}
+
+		[Fact]
+		public void SendPagerMessageReturnsTheAnswerOrATimeout()
+		{
+			sdk.UserID = "alice";
+			sdk.RegistrationProxy = "127.0.0.1";
+			sdk.UDPPort = 15240;
+			sdk.Initialize("127.0.0.1");
+			using (var peer = new UdpClient(new IPEndPoint(IPAddress.Loopback, 15340)))
+			{
+				var answer = Task.Run(() =>
+				{
+					var from = new IPEndPoint(IPAddress.Any, 0);
+					string request = Encoding.ASCII.GetString(peer.Receive(ref from));
+					string headers = string.Join("\r\n", Array.FindAll(request.Split(new[] { "\r\n" }, StringSplitOptions.None),
+						l => l.StartsWith("Via:") || l.StartsWith("From:") || l.StartsWith("To:") || l.StartsWith("Call-ID:") || l.StartsWith("CSeq:")));
+					byte[] reply = Encoding.ASCII.GetBytes("SIP/2.0 202 Accepted\r\n" + headers + "\r\nContent-Length: 0\r\n\r\n");
+					peer.Send(reply, reply.Length, from);
+					return request;
+				});
+				Assert.Equal("202 Accepted", sdk.SendPagerMessage("sip:bob@127.0.0.1:15340", "hello", "greeting"));
+				Assert.Contains("Subject: greeting", answer.Result);
+				Assert.EndsWith("\r\n\r\nhello", answer.Result);
+
+				Assert.Equal("408 Request Timeout", sdk.SendPagerMessage("sip:bob@127.0.0.1:15340", "anyone?", ""));
+			}
+			sdk.Shutdown();
+			var ex = Assert.Throws<SipSdkException>(() => sdk.SendPagerMessage("sip:bob@127.0.0.1:15340", "hello", ""));
+			Assert.Equal(SipSdkDll.E_NOTINITIALIZED, ex.HResult);
 		}
 	}
 }
