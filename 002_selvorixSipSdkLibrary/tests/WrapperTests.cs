@@ -145,5 +145,66 @@ namespace selvorix.SipSdkLibrary.Tests
 			var ex = Assert.Throws<SipSdkException>(() => sdk.SendPagerMessage("sip:bob@127.0.0.1:15340", "hello", ""));
 			Assert.Equal(SipSdkDll.E_NOTINITIALIZED, ex.HResult);
 		}
+
+		private static bool WaitFor(Func<bool> condition)
+		{
+			DateTime until = DateTime.Now.AddSeconds(6);
+			while (!condition() && DateTime.Now < until)
+			{
+				Application.DoEvents();
+				System.Threading.Thread.Sleep(10);
+			}
+			return condition();
+		}
+
+		private static string WriteTone()
+		{
+			string path = Path.GetTempFileName();
+			using (var w = new BinaryWriter(File.Create(path)))
+			{
+				int count = 16000;
+				w.Write("RIFF".ToCharArray()); w.Write(36 + 2 * count); w.Write("WAVEfmt ".ToCharArray());
+				w.Write(16); w.Write((short)1); w.Write((short)1); w.Write(16000); w.Write(32000);
+				w.Write((short)2); w.Write((short)16); w.Write("data".ToCharArray()); w.Write(2 * count);
+				for (int i = 0; i < count; i++) w.Write((short)(16000 * Math.Sin(2 * Math.PI * 440 * i / 16000)));
+			}
+			return path;
+		}
+
+		[Theory]
+		[InlineData(0, "PCMU")]
+		[InlineData(1, "PCMA")]
+		public void TwoPhonesCarryPlayedAudioIntoARecording(int codec, string name)
+		{
+			using (var bob = new SipSdkDllWrapper(control))
+			{
+				sdk.UserID = "alice";
+				sdk.UDPPort = 15242 + 2 * codec;
+				sdk.Initialize("127.0.0.1");
+				sdk.DeselectAllVoiceCodecs();
+				sdk.SelectVoiceCodec(codec);
+				bob.UserID = "bob";
+				bob.UDPPort = 15342 + 2 * codec;
+				bob.RtpPortStart = 31000;
+				bob.Initialize("127.0.0.1");
+				bob.OnConnectingLineEvent += (from, local, line) => bob.AcceptCall();
+
+				sdk.Connect("bob@127.0.0.1:" + bob.UDPPort);
+				Assert.True(WaitFor(() => sdk.GetCallState(0) == SipSdkDll.ECallState.SIPSDK_CallState_Connected));
+				Assert.Equal(name, sdk.GetNegotiatedCodecName(0));
+				string record = Path.GetTempFileName();
+				bob.StartRecording(record);
+				sdk.StartPlaying(WriteTone());
+				Assert.True(WaitFor(() => !sdk.IsPlaying));
+				bob.StopRecording();
+
+				byte[] wav = File.ReadAllBytes(record);
+				int peak = 0;
+				for (int i = 44; i + 1 < wav.Length; i += 2) peak = Math.Max(peak, Math.Abs((int)BitConverter.ToInt16(wav, i)));
+				Assert.InRange(peak, 15000, 17000);
+				bob.Shutdown();
+				sdk.Shutdown();
+			}
+		}
 	}
 }

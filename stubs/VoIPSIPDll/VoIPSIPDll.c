@@ -94,6 +94,14 @@ typedef struct {
     /* media */
     int rtp_fd, rtp_port, remote_pts[8], nremote_pts;
     struct sockaddr_in rtp_peer;
+    unsigned short seq;
+    unsigned int ts, ssrc;
+    short rx[1600];
+    int rx_len;
+    short *play; /* a file playing on this line: into the call, or to the speaker */
+    int play_len, play_pos, play_to_speaker;
+    FILE *rec;
+    int rec_samples;
 } line_t;
 
 enum { PEND_NONE, PEND_HOLD, PEND_UNHOLD };
@@ -144,6 +152,10 @@ typedef struct instance {
     double reg_sent, reg_refresh, keepalive_next, stun_sent;
     unsigned char stun_id[12];
     pager_t *pagers;
+    /* media */
+    double next_frame, spk_energy, mic_energy;
+    short *ring;
+    int ring_len, ring_pos;
 } inst_t;
 
 /* ---------- helpers ---------- */
@@ -291,9 +303,13 @@ static void local_uri(account_t *a, char *out, size_t size)
 
 /* ---------- instance ---------- */
 
+static void close_recording(line_t *l);
+
 static void clear_line(line_t *l)
 {
     if (l->rtp_fd > 0) close(l->rtp_fd);
+    close_recording(l);
+    free(l->play);
     free(l->invite);
     memset(l, 0, sizeof *l);
     l->state = CS_FREE;
@@ -1187,7 +1203,7 @@ static int bind_rtp(inst_t *p, line_t *l, int line)
     if (l->rtp_fd >= 0) return 0;
     for (int port = p->rtp_port_start + 2 * line; port < p->rtp_port_start + 2000; port += 2 * p->max_lines) {
         int fd = bind_socket(SOCK_DGRAM, p->listen_ip, port);
-        if (fd >= 0) { l->rtp_fd = fd; l->rtp_port = port; return 0; }
+        if (fd >= 0) { l->rtp_fd = fd; l->rtp_port = port; l->ssrc = random(); l->seq = random(); return 0; }
     }
     return -1;
 }
@@ -2005,6 +2021,8 @@ int SIPSDK_Shutdown(inst_t *p)
     p->initialized = 0;
     p->reg_sent = p->reg_refresh = p->stun_sent = 0;
     while (p->pagers) free_pager(p, p->pagers);
+    free(p->ring);
+    p->ring = NULL;
     free_lines(p);
     pthread_mutex_unlock(&p->lock);
     return S_OK;
@@ -2012,23 +2030,267 @@ int SIPSDK_Shutdown(inst_t *p)
 
 /* ---------- media ---------- */
 
-static void media_end(inst_t *p, int line) { (void)p; (void)line; }
-static void media_tick(inst_t *p, double now) { (void)p; (void)now; }
+static int ulaw_decode(unsigned char u)
+{
+    u = ~u;
+    int t = (((u & 0x0f) << 3) + 0x84) << ((u & 0x70) >> 4);
+    return (u & 0x80) ? 0x84 - t : t - 0x84;
+}
+
+static unsigned char ulaw_encode(int x)
+{
+    int sign = x < 0 ? 0x80 : 0, seg = 0;
+    if (x < 0) x = -x;
+    if (x > 32635) x = 32635;
+    x += 0x84;
+    for (int v = x >> 7; v > 1 && seg < 7; v >>= 1) seg++;
+    return ~(sign | (seg << 4) | ((x >> (seg + 3)) & 0x0f));
+}
+
+static int alaw_decode(unsigned char a)
+{
+    a ^= 0x55;
+    int seg = (a & 0x70) >> 4, t = (a & 0x0f) << 4;
+    t = seg ? (t + 0x108) << (seg - 1) : t + 8;
+    return (a & 0x80) ? t : -t;
+}
+
+static unsigned char alaw_encode(int x)
+{
+    int mask = x >= 0 ? 0xd5 : 0x55, seg = 0;
+    if (x < 0) x = -x - 1;
+    if (x > 32767) x = 32767;
+    for (int v = x >> 8; v > 0 && seg < 7; v >>= 1) seg++;
+    int aval = seg < 1 ? (x >> 4) & 0x0f : (x >> (seg + 3)) & 0x0f;
+    return ((seg << 4) | aval) ^ mask;
+}
+
+/* A WAV file of 16-bit mono PCM at any rate, taken to 8 kHz; NULL when it is not one. */
+static short *read_wav(const char *path, int *count, const char **why)
+{
+    unsigned char h[12], ch[8];
+    int rate = 0, fmt_ok = 0;
+    short *out = NULL;
+    FILE *f = path && *path ? fopen(path, "rb") : NULL;
+    *why = "can't be opened";
+    if (!f) return NULL;
+    *why = "is not a 16-bit mono PCM WAV file";
+    if (fread(h, 1, 12, f) != 12 || memcmp(h, "RIFF", 4) || memcmp(h + 8, "WAVE", 4)) { fclose(f); return NULL; }
+    while (fread(ch, 1, 8, f) == 8) {
+        unsigned size = ch[4] | ch[5] << 8 | ch[6] << 16 | (unsigned)ch[7] << 24;
+        if (!memcmp(ch, "fmt ", 4)) {
+            unsigned char fm[16];
+            if (size < 16 || fread(fm, 1, 16, f) != 16) break;
+            fmt_ok = (fm[0] | fm[1] << 8) == 1 && (fm[2] | fm[3] << 8) == 1 && (fm[14] | fm[15] << 8) == 16;
+            rate = fm[4] | fm[5] << 8 | fm[6] << 16 | fm[7] << 24;
+            fseek(f, size - 16 + (size & 1), SEEK_CUR);
+        } else if (!memcmp(ch, "data", 4) && fmt_ok && rate > 0) {
+            int n = size / 2;
+            short *in = malloc((n + 1) * sizeof *in);
+            n = fread(in, 2, n, f);
+            *count = (int)((long long)n * 8000 / rate);
+            out = malloc((*count + 1) * sizeof *out);
+            for (int i = 0; i < *count; i++) out[i] = in[(long long)i * rate / 8000];
+            free(in);
+            break;
+        } else fseek(f, size + (size & 1), SEEK_CUR);
+    }
+    fclose(f);
+    if (out && !*count) { free(out); out = NULL; }
+    return out;
+}
+
+static void wav_header(FILE *f, int samples)
+{
+    unsigned char h[44] = "RIFF\0\0\0\0WAVEfmt \x10\0\0\0\x01\0\x01\0\x40\x1f\0\0\x80\x3e\0\0\x02\0\x10\0data";
+    unsigned data = samples * 2, riff = data + 36;
+    for (int i = 0; i < 4; i++) { h[4 + i] = riff >> (8 * i); h[40 + i] = data >> (8 * i); }
+    fseek(f, 0, SEEK_SET);
+    fwrite(h, 1, 44, f);
+    fseek(f, 0, SEEK_END);
+}
+
+static void close_recording(line_t *l)
+{
+    if (!l->rec) return;
+    wav_header(l->rec, l->rec_samples);
+    fclose(l->rec);
+    l->rec = NULL;
+}
+
+static double level(const int *x)
+{
+    double sum = 0;
+    for (int i = 0; i < 160; i++) sum += (double)x[i] * x[i];
+    double v = sqrt(sum / 160) * 141.0 / 32768;
+    return v > 100 ? 100 : v;
+}
+
+static void stop_play(inst_t *p, int line)
+{
+    line_t *l = &p->lines[line];
+    if (!l->play) return;
+    free(l->play);
+    l->play = NULL;
+    post_line(p, EV_PLAYFILE_STOP, line);
+}
+
+static void media_end(inst_t *p, int line)
+{
+    stop_play(p, line);
+    close_recording(&p->lines[line]);
+}
 
 static void on_rtp(inst_t *p, int line)
 {
-    char buf[2048];
-    if (recv(p->lines[line].rtp_fd, buf, sizeof buf, 0) < 0) {}
+    unsigned char b[2048];
+    line_t *l = &p->lines[line];
+    int n = recv(l->rtp_fd, b, sizeof b, 0);
+    if (n < 12 || (b[0] >> 6) != 2) return;
+    int off = 12 + 4 * (b[0] & 0x0f), pt = b[1] & 0x7f;
+    if ((b[0] & 0x10) && n >= off + 4) off += 4 + 4 * (b[off + 2] << 8 | b[off + 3]);
+    if (pt != 0 && pt != 8) return;
+    for (int i = off; i < n; i++) {
+        if (l->rx_len == 1600) { memmove(l->rx, l->rx + 160, (1600 - 160) * sizeof *l->rx); l->rx_len -= 160; }
+        l->rx[l->rx_len++] = pt == 0 ? ulaw_decode(b[i]) : alaw_decode(b[i]);
+    }
 }
 
-#define NOT_YET(decl) int decl { if (!p) return E_POINTER; return fail(p, E_FAIL, "Not available in this engine stand-in yet"); }
-NOT_YET(SIPSDK_StartPlaying(inst_t *p, const char *file))
-NOT_YET(SIPSDK_StartPlayingAtLine(inst_t *p, const char *file, int line))
-NOT_YET(SIPSDK_StopPlaying(inst_t *p))
-NOT_YET(SIPSDK_StopPlayingAtLine(inst_t *p, int line))
-NOT_YET(SIPSDK_StartRecording(inst_t *p, const char *file))
-NOT_YET(SIPSDK_StopRecording(inst_t *p))
+/* Takes the next 160 samples of a file, adding them to out. */
+static int take_play(line_t *l, int *out)
+{
+    for (int i = 0; i < 160 && l->play_pos < l->play_len; i++) out[i] += l->play[l->play_pos++];
+    return l->play_pos >= l->play_len;
+}
 
-int SIPSDK_IsPlaying(inst_t *p, int *playing) { if (!p) return E_POINTER; if (playing) *playing = 0; return S_OK; }
-int SIPSDK_GetSpeakerEnergy(inst_t *p, double *v) { if (!p) return E_POINTER; if (v) *v = 0; return S_OK; }
-int SIPSDK_GetMicrophoneEnergy(inst_t *p, double *v) { if (!p) return E_POINTER; if (v) *v = 0; return S_OK; }
+static void scale(int *x, int volume, int muted)
+{
+    for (int i = 0; i < 160; i++) {
+        int v = muted ? 0 : x[i] * volume / 50;
+        x[i] = v > 32767 ? 32767 : v < -32768 ? -32768 : v;
+    }
+}
+
+/* One 20 ms frame: what each line sends and receives, and what the speaker hears. */
+static void media_frame(inst_t *p)
+{
+    int mix[160] = { 0 }, ringing = 0;
+    p->mic_energy = 0;
+    for (int line = 0; line < p->max_lines; line++) {
+        line_t *l = &p->lines[line];
+        int in[160] = { 0 }, out[160] = { 0 }, ended = 0;
+        if (l->state == CS_INBOUND) ringing = 1;
+        if (connected(l) && l->rtp_fd >= 0) {
+            int n = l->rx_len < 160 ? l->rx_len : 160;
+            for (int i = 0; i < n; i++) in[i] = l->rx[i];
+            memmove(l->rx, l->rx + n, (l->rx_len - n) * sizeof *l->rx);
+            l->rx_len -= n;
+            if (line == p->cur_line || l->state == CS_CONFERENCED) for (int i = 0; i < 160; i++) mix[i] += in[i];
+            if (l->state != CS_REMOTEHELD && l->rtp_peer.sin_port && l->codec >= 0) {
+                unsigned char pkt[12 + 160];
+                if (l->play && !l->play_to_speaker) ended = take_play(l, out);
+                scale(out, p->mic_vol, p->mic_mute);
+                if (line == p->cur_line) p->mic_energy = level(out);
+                pkt[0] = 0x80;
+                pkt[1] = CODECS[l->codec].pt;
+                pkt[2] = l->seq >> 8; pkt[3] = l->seq++;
+                for (int i = 0; i < 4; i++) { pkt[4 + i] = l->ts >> (24 - 8 * i); pkt[8 + i] = l->ssrc >> (24 - 8 * i); }
+                l->ts += 160;
+                for (int i = 0; i < 160; i++) pkt[12 + i] = CODECS[l->codec].pt == 0 ? ulaw_encode(out[i]) : alaw_encode(out[i]);
+                if (sendto(l->rtp_fd, pkt, sizeof pkt, 0, (struct sockaddr *)&l->rtp_peer, sizeof l->rtp_peer) < 0) {}
+            }
+        }
+        if (l->rec) {
+            short s16[160];
+            for (int i = 0; i < 160; i++) s16[i] = in[i];
+            l->rec_samples += fwrite(s16, 2, 160, l->rec);
+        }
+        if (l->play && l->play_to_speaker) ended = take_play(l, mix);
+        if (ended) stop_play(p, line);
+    }
+    if (ringing && p->play_ringtone && !p->ring) {
+        const char *why;
+        p->ring = read_wav(p->ringtone, &p->ring_len, &why);
+        p->ring_pos = 0;
+    }
+    if (!ringing && p->ring) { free(p->ring); p->ring = NULL; }
+    if (ringing && p->play_ringtone && p->ring)
+        for (int i = 0; i < 160; i++) { mix[i] += p->ring[p->ring_pos++]; if (p->ring_pos >= p->ring_len) p->ring_pos = 0; }
+    scale(mix, p->spk_vol, p->spk_mute);
+    p->spk_energy = level(mix);
+}
+
+static void media_tick(inst_t *p, double now)
+{
+    if (now - p->next_frame > 1) p->next_frame = now;
+    while (now >= p->next_frame) {
+        media_frame(p);
+        p->next_frame += 0.02;
+    }
+}
+
+static int start_play(inst_t *p, const char *file, int line, int fallback)
+{
+    const char *why;
+    int count = 0;
+    if (!p) return E_POINTER;
+    if (check_line(p, line)) return E_INVALIDARG;
+    pthread_mutex_lock(&p->lock);
+    short *samples = read_wav(file, &count, &why);
+    if (!samples && fallback && !strcmp(why, "can't be opened")) samples = read_wav(p->ringtone, &count, &why);
+    if (!samples) {
+        pthread_mutex_unlock(&p->lock);
+        return fail(p, E_FAIL, "'%s' %s", file ? file : "", why);
+    }
+    line_t *l = &p->lines[line];
+    free(l->play);
+    l->play = samples;
+    l->play_len = count;
+    l->play_pos = 0;
+    l->play_to_speaker = !connected(l);
+    pthread_mutex_unlock(&p->lock);
+    return S_OK;
+}
+
+int SIPSDK_StartPlaying(inst_t *p, const char *file) { return start_play(p, file, p ? p->cur_line : 0, 1); }
+int SIPSDK_StartPlayingAtLine(inst_t *p, const char *file, int line) { return start_play(p, file, line, 0); }
+
+int SIPSDK_StopPlayingAtLine(inst_t *p, int line)
+{
+    if (!p) return E_POINTER;
+    if (check_line(p, line)) return E_INVALIDARG;
+    LOCKED(p, stop_play(p, line));
+    return S_OK;
+}
+
+int SIPSDK_StopPlaying(inst_t *p) { return SIPSDK_StopPlayingAtLine(p, p ? p->cur_line : 0); }
+
+int SIPSDK_IsPlaying(inst_t *p, int *playing) { LOCKED(p, if (playing) *playing = p->lines[p->cur_line].play != NULL); return S_OK; }
+
+int SIPSDK_StartRecording(inst_t *p, const char *file)
+{
+    if (!p) return E_POINTER;
+    FILE *f = fopen(file ? file : "", "wb");
+    if (!f) return fail(p, E_FAIL, "Can't write %s: %s", file ? file : "", strerror(errno));
+    pthread_mutex_lock(&p->lock);
+    line_t *l = &p->lines[p->cur_line];
+    close_recording(l);
+    l->rec = f;
+    l->rec_samples = 0;
+    wav_header(f, 0);
+    pthread_mutex_unlock(&p->lock);
+    return S_OK;
+}
+
+int SIPSDK_StopRecording(inst_t *p)
+{
+    if (!p) return E_POINTER;
+    pthread_mutex_lock(&p->lock);
+    if (p->lines[p->cur_line].rec) close_recording(&p->lines[p->cur_line]);
+    else for (int i = 0; i < p->max_lines; i++) close_recording(&p->lines[i]);
+    pthread_mutex_unlock(&p->lock);
+    return S_OK;
+}
+
+int SIPSDK_GetSpeakerEnergy(inst_t *p, double *v) { LOCKED(p, if (v) *v = p->spk_energy); return S_OK; }
+int SIPSDK_GetMicrophoneEnergy(inst_t *p, double *v) { LOCKED(p, if (v) *v = p->mic_energy); return S_OK; }
