@@ -240,6 +240,26 @@ static void fire_all(inst_t *p, event_t *e)
     }
 }
 
+typedef struct { inst_t *p; event_t *ev; } batch_t;
+
+static void *fire_batch(void *arg)
+{
+    batch_t *b = arg;
+    fire_all(b->p, b->ev);
+    return NULL;
+}
+
+/* Raises queued callbacks from a thread of the engine that ends after them: Mono waits at exit for
+   every thread that has run a managed callback, so the long-lived engine thread never runs one. */
+static void raise_events(inst_t *p, event_t *ev)
+{
+    pthread_t t;
+    batch_t b = { p, ev };
+    if (!ev) return;
+    pthread_create(&t, NULL, fire_batch, &b);
+    pthread_join(t, NULL);
+}
+
 /* ---------- URL helpers ---------- */
 
 typedef struct { char display[SMALL], user[SMALL], host[SMALL]; int port; } url_t;
@@ -1955,7 +1975,7 @@ static void *engine_thread(void *arg)
         int stop = p->stop;
         event_t *ev = take_events(p);
         pthread_mutex_unlock(&p->lock);
-        fire_all(p, ev);
+        raise_events(p, ev);
         if (stop) break;
     }
     return NULL;
