@@ -169,6 +169,10 @@ Public Class CallTests
             Assert.Contains("a=recvonly", peer.WaitFor("SIP/2.0 200").Body)
             Assert.True(Phone.WaitFor(Function() Status(phone, 0) = "Remote Hold"))
             Assert.Equal(SipSdkDll.ECallState.SIPSDK_CallState_RemoteHeld, phone.Sdk.GetCallState(0))
+
+            phone.Form.ShutdownToolStripMenuItem.PerformClick()
+            Assert.NotNull(peer.WaitFor("BYE"))
+            Assert.Equal("Not initialized", phone.Status)
             Assert.Empty(phone.MessageBoxes)
         End Using
     End Sub

@@ -131,7 +131,6 @@ typedef struct instance {
     char forward_uri[MAXSTR], ringtone[MAXSTR], accept_language[SMALL];
     int dnd, play_ringtone, agc, aec, noise_reduction, echo_tail;
     int spk_vol, mic_vol, spk_mute, mic_mute, log_enabled;
-    int out_dev, in_dev;
     int codec_order[NCODECS], codec_sel[NCODECS];
     int reg_code;
     char reg_text[SMALL];
@@ -230,6 +229,11 @@ static event_t *take_events(inst_t *p)
     return e;
 }
 
+static void drop_events(inst_t *p)
+{
+    for (event_t *e = take_events(p), *n; e; e = n) { n = e->next; free(e->s1); free(e->s2); free(e->s3); free(e); }
+}
+
 static void fire_all(inst_t *p, event_t *e)
 {
     while (e) {
@@ -316,7 +320,7 @@ static void local_uri(account_t *a, char *out, size_t size)
     X(RegisterExpiration, reg_expiration) X(NATKeepAlive, nat_keepalive) X(RtpPortStart, rtp_port_start) \
     X(DndEnabled, dnd) X(PlayRingtone, play_ringtone) X(AGC, agc) X(AEC, aec) X(NoiseReduction, noise_reduction) \
     X(EchoTail, echo_tail) X(SpeakerVolume, spk_vol) X(MicrophoneVolume, mic_vol) X(SpeakerMuted, spk_mute) \
-    X(MicrophoneMuted, mic_mute) X(LogEnabled, log_enabled) X(OutDevice, out_dev) X(InDevice, in_dev)
+    X(MicrophoneMuted, mic_mute) X(LogEnabled, log_enabled)
 #define STR_SETTINGS(X) X(ForwardURI, forward_uri) X(RingtoneFile, ringtone) X(AcceptLanguage, accept_language)
 #define ACC_SETTINGS(X) X(UserID, user) X(LoginID, login) X(Password, password) X(DisplayName, display) \
     X(Realm, realm) X(RegistrationProxy, regproxy) X(OutboundProxy, outproxy) X(Identity, identity)
@@ -374,7 +378,7 @@ int SIPSDK_Destroy(inst_t *p)
 {
     if (!p) return E_POINTER;
     SIPSDK_Shutdown(p);
-    for (event_t *e = take_events(p), *n; e; e = n) { n = e->next; free(e->s1); free(e->s2); free(e->s3); free(e); }
+    drop_events(p);
     free(p->accounts);
     free(p->lines);
     pthread_mutex_destroy(&p->lock);
@@ -1086,14 +1090,21 @@ static void digest_header(account_t *a, sipmsg_t *resp, const char *method, cons
 
 /* ---------- registration ---------- */
 
+/* The Request-URI of a REGISTER: the registration proxy's host, and its port when one is given. */
+static void registrar_uri(account_t *a, char *out, size_t size)
+{
+    url_t u;
+    parse_url(a->regproxy, &u);
+    if (strchr(a->regproxy, ':')) snprintf(out, size, "sip:%s:%d", u.host, u.port);
+    else snprintf(out, size, "sip:%s", u.host);
+}
+
 static void send_register(inst_t *p, const char *auth)
 {
     account_t *a = &p->accounts[p->reg_account];
     char ruri[MAXSTR], from[MAXSTR], extra[2 * MAXSTR], branch[32];
-    url_t u;
     dest_t d;
-    parse_url(a->regproxy, &u);
-    snprintf(ruri, sizeof ruri, "sip:%s%s%.0d", u.host, strchr(a->regproxy, ':') ? ":" : "", strchr(a->regproxy, ':') ? u.port : 0);
+    registrar_uri(a, ruri, sizeof ruri);
     if (resolve_uri(p, a->outproxy[0] ? a->outproxy : a->regproxy, &d)) {
         p->reg_sent = 0;
         p->reg_code = 408;
@@ -1143,9 +1154,7 @@ static void on_register_response(inst_t *p, sipmsg_t *m)
     local_uri(a, uri, sizeof uri);
     if ((m->code == 401 || m->code == 407) && !p->reg_auth_tried) {
         p->reg_auth_tried = 1;
-        url_t u;
-        parse_url(a->regproxy, &u);
-        snprintf(ruri, sizeof ruri, "sip:%s%s%.0d", u.host, strchr(a->regproxy, ':') ? ":" : "", strchr(a->regproxy, ':') ? u.port : 0);
+        registrar_uri(a, ruri, sizeof ruri);
         digest_header(a, m, "REGISTER", ruri, auth, sizeof auth);
         send_register(p, auth);
         return;
@@ -2024,13 +2033,15 @@ int SIPSDK_Shutdown(inst_t *p)
 {
     if (!p) return E_POINTER;
     if (!p->initialized) return S_OK;
-    for (int i = 0; i < p->max_lines; i++)
-        if (p->lines[i].state != CS_FREE) { SIPSDK_SetPhoneLine(p, i); SIPSDK_Disconnect(p); }
     pthread_mutex_lock(&p->lock);
     p->stop = 1;
     pthread_mutex_unlock(&p->lock);
     pthread_join(p->thread, NULL);
+    /* Every call ends with BYE or CANCEL; the caller clears its own view, so no event is raised. */
+    for (int i = 0; i < p->max_lines; i++)
+        if (p->lines[i].state != CS_FREE) { SIPSDK_SetPhoneLine(p, i); SIPSDK_Disconnect(p); }
     pthread_mutex_lock(&p->lock);
+    drop_events(p);
     if (p->udp_fd >= 0) close(p->udp_fd);
     if (p->tcp_fd >= 0) close(p->tcp_fd);
     for (int i = 0; i < MAXCONN; i++) if (p->conns[i].fd > 0) close(p->conns[i].fd);
