@@ -7,19 +7,6 @@ Public Class CallTests
         Return phone.LineText(lineNo, phone.Form.ChStatus)
     End Function
 
-    ''' <summary>
-    ''' Dials the peer as bob and lets it answer; returns the INVITE.
-    ''' </summary>
-    Private Shared Function ConnectCall(ByVal phone As Phone, ByVal peer As SipPeer) As SipText
-        phone.Form.TbSipUri.Text = peer.Uri("bob")
-        phone.Form.BtnDial.PerformClick()
-        Dim invite As SipText = peer.WaitFor("INVITE")
-        peer.Reply(invite, 200, "OK", "", SipPeer.Sdp(15400, "8 0"))
-        Assert.True(Phone.WaitFor(Function() Status(phone, 0) = "Connected"))
-        Assert.NotNull(peer.WaitFor("ACK"))
-        Return invite
-    End Function
-
     <Fact>
     Public Sub OutgoingCallRingsConnectsAndHangsUp()
         Phone.SetAccount("alice", 15210)
@@ -149,7 +136,7 @@ Public Class CallTests
         Phone.SetAccount("alice", 15218)
         Using peer As New SipPeer(15318), phone As New Phone()
             phone.Initialize()
-            Dim invite As SipText = ConnectCall(phone, peer)
+            Dim invite As SipText = phone.ConnectCall(peer)
 
             phone.Form.BtnHold.PerformClick()
             Dim hold As SipText = peer.WaitFor("INVITE")
@@ -182,7 +169,7 @@ Public Class CallTests
         Phone.SetAccount("alice", 15220)
         Using peer As New SipPeer(15320), phone As New Phone()
             phone.Initialize()
-            Dim invite As SipText = ConnectCall(phone, peer)
+            Dim invite As SipText = phone.ConnectCall(peer)
 
             phone.Form.Btn5.PerformClick()
             Dim info As SipText = peer.WaitFor("INFO")
@@ -208,7 +195,7 @@ Public Class CallTests
         Phone.SetAccount("alice", 15222)
         Using peer As New SipPeer(15322), phone As New Phone()
             phone.Initialize()
-            ConnectCall(phone, peer)
+            phone.ConnectCall(peer)
             phone.Form.TbSipUri.Text = "carol@127.0.0.1:15399"
             phone.Form.BtnTransfer.PerformClick()
             Dim refer As SipText = peer.WaitFor("REFER")
@@ -225,7 +212,7 @@ Public Class CallTests
         Phone.SetAccount("alice", 15224)
         Using peer As New SipPeer(15324), target As New SipPeer(15325), phone As New Phone()
             phone.Initialize()
-            Dim invite As SipText = ConnectCall(phone, peer)
+            Dim invite As SipText = phone.ConnectCall(peer)
             Dim tag As String = invite.Header("From").Split({"tag="}, StringSplitOptions.None)(1)
             peer.Request("REFER", 15224, invite.Header("Call-ID"), 7, tag, "Refer-To: <" & target.Uri("carol") & ">" & vbCrLf)
             Assert.NotNull(peer.WaitFor("SIP/2.0 202"))
@@ -241,7 +228,7 @@ Public Class CallTests
         Phone.SetAccount("alice", 15226)
         Using peer As New SipPeer(15326), phone As New Phone()
             phone.Initialize()
-            ConnectCall(phone, peer)
+            phone.ConnectCall(peer)
             phone.Form.TbSipUri.Text = ""
             phone.OnDialog(Of SelectLineForm)(Sub(dlg)
                                                   dlg.LvCallList.SelectedIndices.Clear()
@@ -262,7 +249,7 @@ Public Class CallTests
         Phone.SetAccount("alice", 15228)
         Using peer As New SipPeer(15328), phone As New Phone()
             phone.Initialize()
-            ConnectCall(phone, peer)
+            phone.ConnectCall(peer)
             phone.Form.LvIncomingCalls.Items(0).Checked = True
             Assert.Equal(SipSdkDll.ECallState.SIPSDK_CallState_Conferenced, phone.Sdk.GetCallState(0))
             phone.Form.LvIncomingCalls.Items(0).Checked = False

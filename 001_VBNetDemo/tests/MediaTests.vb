@@ -51,13 +51,7 @@ Public Class MediaTests
         Return payloads
     End Function
 
-    Private Shared Function ConnectCall(ByVal phone As Phone, ByVal peer As SipPeer, ByVal peerRtpPort As Integer) As Integer
-        phone.Form.TbSipUri.Text = peer.Uri("bob")
-        phone.Form.BtnDial.PerformClick()
-        Dim invite As SipText = peer.WaitFor("INVITE")
-        peer.Reply(invite, 200, "OK", "", SipPeer.Sdp(peerRtpPort, "8"))
-        Dim lineNo As Integer = phone.Sdk.PhoneLine
-        Assert.True(Phone.WaitFor(Function() phone.LineText(lineNo, phone.Form.ChStatus) = "Connected"))
+    Private Shared Function RtpPort(ByVal invite As SipText) As Integer
         Return CInt(Regex.Match(invite.Body, "m=audio (\d+)").Groups(1).Value)
     End Function
 
@@ -116,7 +110,7 @@ Public Class MediaTests
         Phone.SetAccount("alice", 15254)
         Using peer As New SipPeer(15354), rtp As New UdpClient(New IPEndPoint(IPAddress.Loopback, 15410)), phone As New Phone()
             phone.Initialize()
-            Dim phoneRtpPort As Integer = ConnectCall(phone, peer, 15410)
+            Dim phoneRtpPort As Integer = RtpPort(phone.ConnectCall(peer, 15410))
 
             phone.Form.TbPlayFile.Text = WriteTone(3)
             phone.Form.BtnStartPlaying.PerformClick()
@@ -149,8 +143,7 @@ Public Class MediaTests
             Dim loud As Integer = Enumerable.Range(0, (wav.Length - 44) \ 2).Count(Function(i) Math.Abs(CInt(BitConverter.ToInt16(wav, 44 + 2 * i))) > 20000)
             Assert.InRange(loud, 3000, 4200)
 
-            phone.Form.TbSpeakerVolume.Value = 0
-            GetType(TrackBar).GetMethod("OnScroll", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(phone.Form.TbSpeakerVolume, {EventArgs.Empty})
+            Phone.Scroll(phone.Form.TbSpeakerVolume, 0)
             SendAudio(rtp, phoneRtpPort, 25)
             Assert.Equal(0, phone.Form.PbSpeakerEnergy.Value)
             Assert.Empty(phone.MessageBoxes)
@@ -177,9 +170,9 @@ Public Class MediaTests
         Phone.SetAccount("alice", 15258)
         Using peer1 As New SipPeer(15358), peer2 As New SipPeer(15359), rtp1 As New UdpClient(New IPEndPoint(IPAddress.Loopback, 15414)), phone As New Phone()
             phone.Initialize()
-            Dim line0Port As Integer = ConnectCall(phone, peer1, 15414)
+            Dim line0Port As Integer = RtpPort(phone.ConnectCall(peer1, 15414))
             phone.Form.LvIncomingCalls.Items(1).Selected = True
-            ConnectCall(phone, peer2, 15416)
+            phone.ConnectCall(peer2, 15416)
             Assert.Equal(1, phone.Sdk.PhoneLine)
 
             SendAudio(rtp1, line0Port, 25)

@@ -62,10 +62,7 @@ Public Class PagerTests
         Phone.SetAccount("alice", 15234)
         Using peer As New SipPeer(15334), phone As New Phone()
             phone.Initialize()
-            phone.Form.TbSipUri.Text = peer.Uri("bob")
-            phone.Form.BtnDial.PerformClick()
-            peer.Reply(peer.WaitFor("INVITE"), 200, "OK", "", SipPeer.Sdp(15400))
-            Assert.True(Phone.WaitFor(Function() phone.LineText(0, phone.Form.ChStatus) = "Connected"))
+            phone.ConnectCall(peer)
             phone.Form.TbSipUri.Text = "carol"
 
             phone.Form.BtnPager.PerformClick()

@@ -110,6 +110,28 @@ Friend Class Phone
         Return condition()
     End Function
 
+    ''' <summary>
+    ''' Dials the peer as bob on the current line and lets it answer with PCMA; returns the INVITE.
+    ''' </summary>
+    Friend Function ConnectCall(ByVal peer As SipPeer, Optional ByVal peerRtpPort As Integer = 15400) As SipText
+        Form.TbSipUri.Text = peer.Uri("bob")
+        Form.BtnDial.PerformClick()
+        Dim invite As SipText = peer.WaitFor("INVITE")
+        peer.Reply(invite, 200, "OK", "", SipPeer.Sdp(peerRtpPort, "8 0"))
+        Dim lineNo As Integer = Sdk.PhoneLine
+        Assert.True(WaitFor(Function() LineText(lineNo, Form.ChStatus) = "Connected"))
+        Assert.NotNull(peer.WaitFor("ACK"))
+        Return invite
+    End Function
+
+    ''' <summary>
+    ''' Moves a volume bar as a user's drag does: setting Value alone raises no Scroll.
+    ''' </summary>
+    Friend Shared Sub Scroll(ByVal bar As TrackBar, ByVal value As Integer)
+        bar.Value = value
+        GetType(TrackBar).GetMethod("OnScroll", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(bar, {EventArgs.Empty})
+    End Sub
+
     Friend Sub Initialize()
         Form.InitializeToolStripMenuItem.PerformClick()
         Pump()

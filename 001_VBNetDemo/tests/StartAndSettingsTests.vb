@@ -174,11 +174,8 @@ Public Class StartAndSettingsTests
         Phone.SetAccount("alice", 15170)
         Using phone As New Phone()
             phone.Initialize()
-            phone.Form.TbSpeakerVolume.Value = 80
-            phone.Form.TbMicrophoneVolume.Value = 20
-            ' A user's drag raises Scroll; setting Value does not.
-            GetType(TrackBar).GetMethod("OnScroll", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(phone.Form.TbSpeakerVolume, {EventArgs.Empty})
-            GetType(TrackBar).GetMethod("OnScroll", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(phone.Form.TbMicrophoneVolume, {EventArgs.Empty})
+            Phone.Scroll(phone.Form.TbSpeakerVolume, 80)
+            Phone.Scroll(phone.Form.TbMicrophoneVolume, 20)
             phone.Form.CbSpeakerMute.Checked = True
             phone.Form.CbMicrophoneMute.Checked = True
             phone.Form.CbSpeakerDevice.SelectedIndex = 0

@@ -524,53 +524,16 @@ static int check_line(inst_t *p, int line)
     return S_OK;
 }
 
-int SIPSDK_GetCallState(inst_t *p, int line, int *state)
-{
-    if (!p) return E_POINTER;
-    if (check_line(p, line)) return E_INVALIDARG;
-    LOCKED(p, if (state) *state = p->lines[line].state);
-    return S_OK;
-}
+/* Getters of a line's values: a bad line index is E_INVALIDARG. */
+#define LINE_GET(name, type, body) int SIPSDK_##name(inst_t *p, int line, type v) \
+    { if (!p) return E_POINTER; if (check_line(p, line)) return E_INVALIDARG; line_t *l = &p->lines[line]; LOCKED(p, body); return S_OK; }
 
-int SIPSDK_GetRemoteURI(inst_t *p, int line, char *out)
-{
-    if (!p) return E_POINTER;
-    if (check_line(p, line)) return E_INVALIDARG;
-    LOCKED(p, out_str(out, p->lines[line].remote));
-    return S_OK;
-}
-
-int SIPSDK_GetLineResponseCode(inst_t *p, int line, int *code)
-{
-    if (!p) return E_POINTER;
-    if (check_line(p, line)) return E_INVALIDARG;
-    LOCKED(p, if (code) *code = p->lines[line].code);
-    return S_OK;
-}
-
-int SIPSDK_GetLineResponseText(inst_t *p, int line, char *out)
-{
-    if (!p) return E_POINTER;
-    if (check_line(p, line)) return E_INVALIDARG;
-    LOCKED(p, out_str(out, p->lines[line].text));
-    return S_OK;
-}
-
-int SIPSDK_GetNegotiatedCodecName(inst_t *p, int line, char *out)
-{
-    if (!p) return E_POINTER;
-    if (check_line(p, line)) return E_INVALIDARG;
-    LOCKED(p, out_str(out, p->lines[line].codec >= 0 ? CODECS[p->lines[line].codec].name : ""));
-    return S_OK;
-}
-
-int SIPSDK_GetNegotiatedPayloadType(inst_t *p, int line, int *pt)
-{
-    if (!p) return E_POINTER;
-    if (check_line(p, line)) return E_INVALIDARG;
-    LOCKED(p, if (pt) *pt = p->lines[line].codec >= 0 ? CODECS[p->lines[line].codec].pt : -1);
-    return S_OK;
-}
+LINE_GET(GetCallState, int *, if (v) *v = l->state)
+LINE_GET(GetRemoteURI, char *, out_str(v, l->remote))
+LINE_GET(GetLineResponseCode, int *, if (v) *v = l->code)
+LINE_GET(GetLineResponseText, char *, out_str(v, l->text))
+LINE_GET(GetNegotiatedCodecName, char *, out_str(v, l->codec >= 0 ? CODECS[l->codec].name : ""))
+LINE_GET(GetNegotiatedPayloadType, int *, if (v) *v = l->codec >= 0 ? CODECS[l->codec].pt : -1)
 
 /* ---------- devices ---------- */
 
