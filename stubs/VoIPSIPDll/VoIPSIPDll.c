@@ -1906,7 +1906,7 @@ static void timers(inst_t *p, double now)
 static void *engine_thread(void *arg)
 {
     inst_t *p = arg;
-    static char buf[65536];
+    char *buf = malloc(65536);
     for (;;) {
         struct pollfd fds[4 + MAXCONN + 64];
         int kind[4 + MAXCONN + 64], n = 0;
@@ -1922,11 +1922,11 @@ static void *engine_thread(void *arg)
         pthread_mutex_lock(&p->lock);
         for (int i = 0; i < n; i++) {
             if (!(fds[i].revents & (POLLIN | POLLHUP | POLLERR))) continue;
-            if (kind[i] == -1) { if (read(p->wake[0], buf, sizeof buf) < 0) {} }
+            if (kind[i] == -1) { if (read(p->wake[0], buf, 65536) < 0) {} }
             else if (kind[i] == -2) {
                 struct sockaddr_in from;
                 socklen_t fl = sizeof from;
-                int len = recvfrom(p->udp_fd, buf, sizeof buf - 1, 0, (struct sockaddr *)&from, &fl);
+                int len = recvfrom(p->udp_fd, buf, 65535, 0, (struct sockaddr *)&from, &fl);
                 dest_t src = { from, 0 };
                 if (len > 0) on_packet(p, buf, len, &src);
             } else if (kind[i] == -3) {
@@ -1950,6 +1950,7 @@ static void *engine_thread(void *arg)
         raise_events(p, ev);
         if (stop) break;
     }
+    free(buf);
     return NULL;
 }
 
