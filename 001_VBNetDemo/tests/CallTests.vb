@@ -81,7 +81,7 @@ Public Class CallTests
             Assert.Contains("RTP/AVP 8", ok.Body)
             Assert.True(Phone.WaitFor(Function() Status(phone, 0) = "Connected" AndAlso phone.LineText(0, phone.Form.ChCodec) = "PCMA"))
 
-            Dim tag As String = ok.Header("To").Split({"tag="}, StringSplitOptions.None)(1)
+            Dim tag As String = ok.Tag("To")
             peer.Request("BYE", 15214, "in1", 2, tag)
             Assert.NotNull(peer.WaitFor("SIP/2.0 200"))
             Assert.True(Phone.WaitFor(Function() phone.Status = "Disconnected: 200: OK"))
@@ -151,7 +151,7 @@ Public Class CallTests
             peer.Reply(unhold, 200, "OK", "", SipPeer.Sdp(15400, "8"))
             Assert.True(Phone.WaitFor(Function() Status(phone, 0) = "Connected"))
 
-            Dim tag As String = invite.Header("From").Split({"tag="}, StringSplitOptions.None)(1)
+            Dim tag As String = invite.Tag("From")
             peer.Request("INVITE", 15218, invite.Header("Call-ID"), 5, tag, body:=SipPeer.Sdp(15400, "8", "sendonly"))
             Assert.Contains("a=recvonly", peer.WaitFor("SIP/2.0 200").Body)
             Assert.True(Phone.WaitFor(Function() Status(phone, 0) = "Remote Hold"))
@@ -178,7 +178,7 @@ Public Class CallTests
             phone.Form.BtnStar.PerformClick()
             Assert.StartsWith("Signal=*", peer.WaitFor("INFO").Body)
 
-            Dim tag As String = invite.Header("From").Split({"tag="}, StringSplitOptions.None)(1)
+            Dim tag As String = invite.Tag("From")
             Dim codes As New Dictionary(Of String, Integer) From {{"5", 5}, {"*", 10}, {"#", 11}, {"D", 15}, {"!", 16}}
             Dim cseq As Integer = 10
             For Each signal As KeyValuePair(Of String, Integer) In codes
@@ -213,7 +213,7 @@ Public Class CallTests
         Using peer As New SipPeer(15324), target As New SipPeer(15325), phone As New Phone()
             phone.Initialize()
             Dim invite As SipText = phone.ConnectCall(peer)
-            Dim tag As String = invite.Header("From").Split({"tag="}, StringSplitOptions.None)(1)
+            Dim tag As String = invite.Tag("From")
             peer.Request("REFER", 15224, invite.Header("Call-ID"), 7, tag, "Refer-To: <" & target.Uri("carol") & ">" & vbCrLf)
             Assert.NotNull(peer.WaitFor("SIP/2.0 202"))
             Dim transferred As SipText = target.WaitFor("INVITE")

@@ -119,4 +119,11 @@ Friend Class SipText
     Friend Function Header(ByVal name As String) As String
         Return If(Headers(name).FirstOrDefault(), "")
     End Function
+
+    ''' <summary>
+    ''' The tag parameter of a From or To header.
+    ''' </summary>
+    Friend Function Tag(ByVal name As String) As String
+        Return Header(name).Split({"tag="}, StringSplitOptions.None)(1)
+    End Function
 End Class
