@@ -168,7 +168,8 @@ Public Class MediaTests
     <Fact>
     Public Sub ConferencedLinesAreHeardBesideTheCurrentOne()
         Phone.SetAccount("alice", 15258)
-        Using peer1 As New SipPeer(15358), peer2 As New SipPeer(15359), rtp1 As New UdpClient(New IPEndPoint(IPAddress.Loopback, 15414)), phone As New Phone()
+        Using peer1 As New SipPeer(15358), peer2 As New SipPeer(15359), rtp1 As New UdpClient(New IPEndPoint(IPAddress.Loopback, 15414)),
+              rtp2 As New UdpClient(New IPEndPoint(IPAddress.Loopback, 15416)), phone As New Phone()
             phone.Initialize()
             Dim line0Port As Integer = RtpPort(phone.ConnectCall(peer1, 15414))
             phone.Form.LvIncomingCalls.Items(1).Selected = True
@@ -181,8 +182,12 @@ Public Class MediaTests
             phone.Form.LvIncomingCalls.Items(0).Checked = True
             phone.Form.LvIncomingCalls.Items(1).Checked = True
             Assert.Equal(1, phone.Sdk.PhoneLine)
+            ReceivedPayloads(rtp1)
+            ReceivedPayloads(rtp2)
             SendAudio(rtp1, line0Port, 25)
             Assert.True(Phone.WaitFor(Function() phone.Form.PbSpeakerEnergy.Value > 0))
+            Assert.Contains(ReceivedPayloads(rtp2), Function(payload) payload.Any(Function(b) b <> &HD5))
+            Assert.All(ReceivedPayloads(rtp1), Sub(payload) Assert.All(payload, Sub(b) Assert.Equal(&HD5, b)))
             Assert.Empty(phone.MessageBoxes)
         End Using
     End Sub

@@ -870,6 +870,9 @@ static const char *cseq_method(sipmsg_t *m)
     return c;
 }
 
+/* Seeded once, when the library is loaded, so that each process draws its own Call-IDs, tags and branches. */
+__attribute__((constructor)) static void seed_random(void) { srandom((unsigned)time(NULL) ^ (unsigned)getpid() << 16); }
+
 static void random_token(char *out, size_t size)
 {
     static unsigned counter;
@@ -2166,11 +2169,16 @@ static void scale(int *x, int volume, int muted)
     }
 }
 
-/* One 20 ms frame: what each line sends and receives, and what the speaker hears. */
+/* One 20 ms frame: what each line sends and receives, and what the speaker hears.
+   A Conferenced line also sends what the other Conferenced lines received in this frame. */
 static void media_frame(inst_t *p)
 {
-    int mix[160] = { 0 }, ringing = 0;
+    int mix[160] = { 0 }, conf[160] = { 0 }, ringing = 0;
     p->mic_energy = 0;
+    for (int line = 0; line < p->max_lines; line++) {
+        line_t *l = &p->lines[line];
+        if (l->state == CS_CONFERENCED && l->rtp_fd >= 0) for (int i = 0; i < 160 && i < l->rx_len; i++) conf[i] += l->rx[i];
+    }
     for (int line = 0; line < p->max_lines; line++) {
         line_t *l = &p->lines[line];
         int in[160] = { 0 }, out[160] = { 0 }, ended = 0;
@@ -2186,6 +2194,7 @@ static void media_frame(inst_t *p)
                 if (l->play && !l->play_to_speaker) ended = take_play(l, out);
                 scale(out, p->mic_vol, p->mic_mute);
                 if (line == p->cur_line) p->mic_energy = level(out);
+                if (l->state == CS_CONFERENCED) for (int i = 0; i < 160; i++) out[i] += conf[i] - in[i];
                 pkt[0] = 0x80;
                 pkt[1] = CODECS[l->codec].pt;
                 pkt[2] = l->seq >> 8; pkt[3] = l->seq++;
