@@ -63,6 +63,11 @@ namespace selvorix.SipSdkLibrary
 		/// control should therefore keep its handle for as long as the DLL can raise events.
 		/// </summary>
 		private Control _control;
+		/// <summary>
+		/// True when this wrapper created the DLL instance, and so destroys it. A wrapper given an
+		/// existing instance leaves that to the one that created it.
+		/// </summary>
+		private bool _ownsInstance;
 
 		/// <summary>
 		/// Creates an instance of the SipSdkDll (by calling SipSdkCreate())
@@ -78,6 +83,7 @@ namespace selvorix.SipSdkLibrary
 			// control, which then receives every event. A null control throws here, before any DLL
 			// instance is created.
 			_pInstance = SipSdkDll.Create(control.Handle);
+			_ownsInstance = true;
 			// Must come after Create, since the handlers are registered on _pInstance.
 			SetupEventHandlers();
 		}
@@ -94,10 +100,8 @@ namespace selvorix.SipSdkLibrary
 			// control's handle has not been created yet, InvokeRequired reports false and events
 			// run on whatever thread the DLL uses.
 			_control = control;
-			// The pointer is adopted as is. Dispose and the finalizer destroy it just as they
-			// destroy one made by the other constructor. Wrappers that share one instance
-			// therefore share its lifetime: the first one disposed or finalized ends it for all of
-			// them.
+			// The pointer is adopted as is, but not owned: Dispose and the finalizer of this
+			// wrapper leave the instance alive for the wrapper that created it, which destroys it.
 			_pInstance = pInstance;
 			// This wrapper's dispatchers are registered on the given instance as well. What
 			// becomes of handlers another wrapper set on the same instance is up to the DLL.
@@ -1640,6 +1644,17 @@ namespace selvorix.SipSdkLibrary
 		#endregion
 
 		#region Events Hookup
+		// The delegates handed to the DLL. The DLL holds only their function pointers, so they
+		// are kept here for as long as this wrapper lives, or the garbage collector would free
+		// them while the DLL can still call them.
+		private readonly System.Collections.Generic.List<Delegate> _dllHandlers = new System.Collections.Generic.List<Delegate>();
+
+		private T Keep<T>(T handler) where T : class
+		{
+			_dllHandlers.Add(handler as Delegate);
+			return handler;
+		}
+
 		// See this function for all events availabe!
 		private void SetupEventHandlers()
 		{
@@ -1647,38 +1662,38 @@ namespace selvorix.SipSdkLibrary
 			// has subscribed yet. Each dispatcher reads its subscriber field at the moment the
 			// event fires, so the public events can be subscribed and unsubscribed at any time
 			// after construction without another call into the DLL.
-			SipSdkDll.SetOnStunSuccessHandler(_pInstance, new SipSdkDll.OnStunSuccess(OnStunSuccess));
-			SipSdkDll.SetOnStunFailureHandler(_pInstance, new SipSdkDll.OnStunFailure(OnStunFailure));
+			SipSdkDll.SetOnStunSuccessHandler(_pInstance, Keep(new SipSdkDll.OnStunSuccess(OnStunSuccess)));
+			SipSdkDll.SetOnStunFailureHandler(_pInstance, Keep(new SipSdkDll.OnStunFailure(OnStunFailure)));
 
-			SipSdkDll.SetOnRegisteredHandler(_pInstance, new SipSdkDll.OnRegistered(OnRegistered));
-			SipSdkDll.SetOnUnregisteredHandler(_pInstance, new SipSdkDll.OnUnregistered(OnUnregistered));
-			SipSdkDll.SetOnRegisterFailedHandler(_pInstance, new SipSdkDll.OnRegisterFailed(OnRegisterFailed));
+			SipSdkDll.SetOnRegisteredHandler(_pInstance, Keep(new SipSdkDll.OnRegistered(OnRegistered)));
+			SipSdkDll.SetOnUnregisteredHandler(_pInstance, Keep(new SipSdkDll.OnUnregistered(OnUnregistered)));
+			SipSdkDll.SetOnRegisterFailedHandler(_pInstance, Keep(new SipSdkDll.OnRegisterFailed(OnRegisterFailed)));
 
-			SipSdkDll.SetOnAlertingHandler(_pInstance, new SipSdkDll.OnAlerting(OnAlerting));
-			SipSdkDll.SetOnConnectingLineHandler(_pInstance, new SipSdkDll.OnConnectingLine(OnConnectingLine));
-			SipSdkDll.SetOnTerminatedLineHandler(_pInstance, new SipSdkDll.OnTerminatedLine(OnTerminatedLine));
-			SipSdkDll.SetOnConnectedLineHandler(_pInstance, new SipSdkDll.OnConnectedLine(OnConnectedLine));
-			SipSdkDll.SetOnHoldLineHandler(_pInstance, new SipSdkDll.OnHoldLine(OnHoldLine));
-			SipSdkDll.SetOnRemoteHoldLineHandler(_pInstance, new SipSdkDll.OnRemoteHoldLine(OnRemoteHoldLine));
-			SipSdkDll.SetOnRedirectSuccessHandler(_pInstance, new SipSdkDll.OnRedirectSuccess(OnRedirectSuccess));
-			SipSdkDll.SetOnRedirectFailureHandler(_pInstance, new SipSdkDll.OnRedirectFailure(OnRedirectFailure));
+			SipSdkDll.SetOnAlertingHandler(_pInstance, Keep(new SipSdkDll.OnAlerting(OnAlerting)));
+			SipSdkDll.SetOnConnectingLineHandler(_pInstance, Keep(new SipSdkDll.OnConnectingLine(OnConnectingLine)));
+			SipSdkDll.SetOnTerminatedLineHandler(_pInstance, Keep(new SipSdkDll.OnTerminatedLine(OnTerminatedLine)));
+			SipSdkDll.SetOnConnectedLineHandler(_pInstance, Keep(new SipSdkDll.OnConnectedLine(OnConnectedLine)));
+			SipSdkDll.SetOnHoldLineHandler(_pInstance, Keep(new SipSdkDll.OnHoldLine(OnHoldLine)));
+			SipSdkDll.SetOnRemoteHoldLineHandler(_pInstance, Keep(new SipSdkDll.OnRemoteHoldLine(OnRemoteHoldLine)));
+			SipSdkDll.SetOnRedirectSuccessHandler(_pInstance, Keep(new SipSdkDll.OnRedirectSuccess(OnRedirectSuccess)));
+			SipSdkDll.SetOnRedirectFailureHandler(_pInstance, Keep(new SipSdkDll.OnRedirectFailure(OnRedirectFailure)));
 
-			SipSdkDll.SetOnDtmfDetectedHandler(_pInstance, new SipSdkDll.OnDtmfDetected(OnDtmfDetected));
-			SipSdkDll.SetOnPlayfileStopHandler(_pInstance, new SipSdkDll.OnPlayfileStop(OnPlayfileStop));
+			SipSdkDll.SetOnDtmfDetectedHandler(_pInstance, Keep(new SipSdkDll.OnDtmfDetected(OnDtmfDetected)));
+			SipSdkDll.SetOnPlayfileStopHandler(_pInstance, Keep(new SipSdkDll.OnPlayfileStop(OnPlayfileStop)));
 
-			SipSdkDll.SetOnPIMIncomingMessageHandler(_pInstance, new SipSdkDll.OnPIMIncomingMessage(OnPIMIncomingMessage));
+			SipSdkDll.SetOnPIMIncomingMessageHandler(_pInstance, Keep(new SipSdkDll.OnPIMIncomingMessage(OnPIMIncomingMessage)));
 
-			SipSdkDll.SetOnLocalMediaStartedHandler(_pInstance, new SipSdkDll.OnLocalMediaStarted(OnLocalMediaStarted));
-			SipSdkDll.SetOnLocalMediaStopedHandler(_pInstance, new SipSdkDll.OnLocalMediaStoped(OnLocalMediaStoped));
-			SipSdkDll.SetOnRemoteMediaStartedHandler(_pInstance, new SipSdkDll.OnRemoteMediaStarted(OnRemoteMediaStarted));
-			SipSdkDll.SetOnRemoteMediaStopedHandler(_pInstance, new SipSdkDll.OnRemoteMediaStoped(OnRemoteMediaStoped));
+			SipSdkDll.SetOnLocalMediaStartedHandler(_pInstance, Keep(new SipSdkDll.OnLocalMediaStarted(OnLocalMediaStarted)));
+			SipSdkDll.SetOnLocalMediaStopedHandler(_pInstance, Keep(new SipSdkDll.OnLocalMediaStoped(OnLocalMediaStoped)));
+			SipSdkDll.SetOnRemoteMediaStartedHandler(_pInstance, Keep(new SipSdkDll.OnRemoteMediaStarted(OnRemoteMediaStarted)));
+			SipSdkDll.SetOnRemoteMediaStopedHandler(_pInstance, Keep(new SipSdkDll.OnRemoteMediaStoped(OnRemoteMediaStoped)));
 
-			SipSdkDll.SetOnPostPagerMessageResultHandler(_pInstance, new SipSdkDll.OnPostPagerMessageResult(OnPostPagerMessageResult));
+			SipSdkDll.SetOnPostPagerMessageResultHandler(_pInstance, Keep(new SipSdkDll.OnPostPagerMessageResult(OnPostPagerMessageResult)));
 
-			SipSdkDll.SetOnOutgoingSipRequestHandler(_pInstance, new SipSdkDll.OnOutgoingSipRequest(OnOutgoingSipRequest));
-			SipSdkDll.SetOnOutgoingSipResponseHandler(_pInstance, new SipSdkDll.OnOutgoingSipResponse(OnOutgoingSipResponse));
-			SipSdkDll.SetOnIncomingSipRequestHandler(_pInstance, new SipSdkDll.OnIncomingSipRequest(OnIncomingSipRequest));
-			SipSdkDll.SetOnIncomingSipResponseHandler(_pInstance, new SipSdkDll.OnIncomingSipResponse(OnIncomingSipResponse));
+			SipSdkDll.SetOnOutgoingSipRequestHandler(_pInstance, Keep(new SipSdkDll.OnOutgoingSipRequest(OnOutgoingSipRequest)));
+			SipSdkDll.SetOnOutgoingSipResponseHandler(_pInstance, Keep(new SipSdkDll.OnOutgoingSipResponse(OnOutgoingSipResponse)));
+			SipSdkDll.SetOnIncomingSipRequestHandler(_pInstance, Keep(new SipSdkDll.OnIncomingSipRequest(OnIncomingSipRequest)));
+			SipSdkDll.SetOnIncomingSipResponseHandler(_pInstance, Keep(new SipSdkDll.OnIncomingSipResponse(OnIncomingSipResponse)));
         }
 		#endregion
 
@@ -1687,7 +1702,10 @@ namespace selvorix.SipSdkLibrary
 		{
 			// Null means no subscriber. The event is then dropped, not kept for handlers added
 			// later.
-			if (this.onRegisteredDelegate != null)
+			// Read once, so that a handler removed on another thread after the test cannot turn
+			// the call below into a null reference.
+			SipSdkDll.OnRegistered handler = this.onRegisteredDelegate;
+			if (handler != null)
 			{
 				// InvokeRequired is true when the DLL raises the event on a thread other than the
 				// one that owns the control's handle. The call is then queued to that thread with
@@ -1700,7 +1718,7 @@ namespace selvorix.SipSdkLibrary
 					// position and count. A mismatch is not caught here; it only shows when the UI
 					// thread runs the queued call. Queued calls run in the order the DLL raised
 					// them, after this dispatcher has already returned.
-					_control.BeginInvoke(this.onRegisteredDelegate, new object[] {localURI});
+					_control.BeginInvoke(handler, new object[] {localURI});
 				}
 				else
 				{
@@ -1709,77 +1727,82 @@ namespace selvorix.SipSdkLibrary
 					// InvokeRequired is then false. Handlers run synchronously before this
 					// dispatcher returns, and an exception from a handler propagates out of it
 					// toward the DLL.
-					this.onRegisteredDelegate(localURI);
+					handler(localURI);
 				}
 			}
 		}
 
 		private void OnUnregistered(string localURI)
 		{
-			if (this.onUnregisteredDelegate != null)
+			SipSdkDll.OnUnregistered handler = this.onUnregisteredDelegate;
+			if (handler != null)
 			{
 				if (_control.InvokeRequired)
 				{
-					_control.BeginInvoke(this.onUnregisteredDelegate, new object[] {localURI});
+					_control.BeginInvoke(handler, new object[] {localURI});
 				}
 				else
 				{
-					this.onUnregisteredDelegate(localURI);
+					handler(localURI);
 				}
 			}
 		}
 		
 		private void OnStunSuccess()
 		{
-			if (this.onStunSuccessDelegate != null)
+			SipSdkDll.OnStunSuccess handler = this.onStunSuccessDelegate;
+			if (handler != null)
 			{
 				if (_control.InvokeRequired)
 				{
 					// The delegate takes no arguments, so it is queued without an argument array.
-					_control.BeginInvoke(this.onStunSuccessDelegate);
+					_control.BeginInvoke(handler);
 				}
 				else
 				{
-					this.onStunSuccessDelegate();
+					handler();
 				}
 			}
 		}
 
 		private void OnStunFailure()
 		{
-			if (this.onStunFailureDelegate != null)
+			SipSdkDll.OnStunFailure handler = this.onStunFailureDelegate;
+			if (handler != null)
 			{
 				if (_control.InvokeRequired)
 				{
-					_control.BeginInvoke(this.onStunFailureDelegate);
+					_control.BeginInvoke(handler);
 				}
 				else
 				{
-					this.onStunFailureDelegate();
+					handler();
 				}
 			}
 		}
 
 		private void OnRegisterFailed(string localURI, SipSdkDll.EStateCause cause)
 		{
-			if (this.onRegisterFailedDelegate != null)
+			SipSdkDll.OnRegisterFailed handler = this.onRegisterFailedDelegate;
+			if (handler != null)
 			{
 				if (_control.InvokeRequired)
 				{
 					// cause is boxed into the array and passed through unchanged; its values are
 					// those of SipSdkDll.EStateCause.
-					_control.BeginInvoke(this.onRegisterFailedDelegate, new object[] {localURI, cause});
+					_control.BeginInvoke(handler, new object[] {localURI, cause});
 				}
 				else
 				{
-					this.onRegisterFailedDelegate(localURI, cause);
+					handler(localURI, cause);
 				}
 			}
 		}
 
 		private void OnAlerting(string from, string localURI, int line)
 		{
-			if (this.onAlertingDelegate != null)
+			SipSdkDll.OnAlerting handler = this.onAlertingDelegate;
+			if (handler != null)
 			{
 				if (_control.InvokeRequired)
 				{
@@ -1787,242 +1810,257 @@ namespace selvorix.SipSdkLibrary
 					// dispatcher has already returned to the DLL. Nothing the handler does can
 					// shape how the DLL continues from this callback. The line argument identifies
 					// the call, while the call methods of this class act on the current PhoneLine.
-					_control.BeginInvoke(this.onAlertingDelegate, new object[] {from, localURI, line});
+					_control.BeginInvoke(handler, new object[] {from, localURI, line});
 				}
 				else
 				{
-					this.onAlertingDelegate(from, localURI, line);
+					handler(from, localURI, line);
 				}
 			}
 		}
 
 		private void OnConnectingLine(string from, string localURI, int line)
 		{
-			if (this.onConnectingLineDelegate != null)
+			SipSdkDll.OnConnectingLine handler = this.onConnectingLineDelegate;
+			if (handler != null)
 			{
 				if (_control.InvokeRequired)
 				{
-					_control.BeginInvoke(this.onConnectingLineDelegate, new object[] {from, localURI, line});
+					_control.BeginInvoke(handler, new object[] {from, localURI, line});
 				}
 				else
 				{
-					this.onConnectingLineDelegate(from, localURI, line);
+					handler(from, localURI, line);
 				}
 			}
 		}
 
 		private void OnTerminatedLine(string from, string localURI, int line)
 		{
-			if (this.onTerminatedLineDelegate != null)
+			SipSdkDll.OnTerminatedLine handler = this.onTerminatedLineDelegate;
+			if (handler != null)
 			{
 				if (_control.InvokeRequired)
 				{
-					_control.BeginInvoke(this.onTerminatedLineDelegate, new object[] {from, localURI, line});
+					_control.BeginInvoke(handler, new object[] {from, localURI, line});
 				}
 				else
 				{
-					this.onTerminatedLineDelegate(from, localURI, line);
+					handler(from, localURI, line);
 				}
 			}
 		}
 
 		private void OnConnectedLine(string from, string localURI, int line)
 		{
-			if (this.onConnectedLineDelegate != null)
+			SipSdkDll.OnConnectedLine handler = this.onConnectedLineDelegate;
+			if (handler != null)
 			{
 				if (_control.InvokeRequired)
 				{
-					_control.BeginInvoke(this.onConnectedLineDelegate, new object[] {from, localURI, line});
+					_control.BeginInvoke(handler, new object[] {from, localURI, line});
 				}
 				else
 				{
-					this.onConnectedLineDelegate(from, localURI, line);
+					handler(from, localURI, line);
 				}
 			}
 		}
 
 		private void OnHoldLine(string from, string localURI, int line)
 		{
-			if (this.onHoldLineDelegate != null)
+			SipSdkDll.OnHoldLine handler = this.onHoldLineDelegate;
+			if (handler != null)
 			{
 				if (_control.InvokeRequired)
 				{
-					_control.BeginInvoke(this.onHoldLineDelegate, new object[] {from, localURI, line});
+					_control.BeginInvoke(handler, new object[] {from, localURI, line});
 				}
 				else
 				{
-					this.onHoldLineDelegate(from, localURI, line);
+					handler(from, localURI, line);
 				}
 			}
 		}
 
 		private void OnRemoteHoldLine(string from, string localURI, int line)
 		{
-			if (this.onRemoteHoldLineDelegate != null)
+			SipSdkDll.OnRemoteHoldLine handler = this.onRemoteHoldLineDelegate;
+			if (handler != null)
 			{
 				if (_control.InvokeRequired)
 				{
-					_control.BeginInvoke(this.onRemoteHoldLineDelegate, new object[] {from, localURI, line});
+					_control.BeginInvoke(handler, new object[] {from, localURI, line});
 				}
 				else
 				{
-					this.onRemoteHoldLineDelegate(from, localURI, line);
+					handler(from, localURI, line);
 				}
 			}
 		}
 
 		private void OnRedirectSuccess(string localURI, int line)
 		{
-			if (this.onRedirectSuccessDelegate != null)
+			SipSdkDll.OnRedirectSuccess handler = this.onRedirectSuccessDelegate;
+			if (handler != null)
 			{
 				if (_control.InvokeRequired)
 				{
 					// The redirect events carry only localURI and the line, with no remote party.
-					_control.BeginInvoke(this.onRedirectSuccessDelegate, new object[] {localURI, line});
+					_control.BeginInvoke(handler, new object[] {localURI, line});
 				}
 				else
 				{
-					this.onRedirectSuccessDelegate(localURI, line);
+					handler(localURI, line);
 				}
 			}
 		}
 
 		private void OnRedirectFailure(string localURI, int line)
 		{
-			if (this.onRedirectFailureDelegate != null)
+			SipSdkDll.OnRedirectFailure handler = this.onRedirectFailureDelegate;
+			if (handler != null)
 			{
 				if (_control.InvokeRequired)
 				{
-					_control.BeginInvoke(this.onRedirectFailureDelegate, new object[] {localURI, line});
+					_control.BeginInvoke(handler, new object[] {localURI, line});
 				}
 				else
 				{
-					this.onRedirectFailureDelegate(localURI, line);
+					handler(localURI, line);
 				}
 			}
 		}
 
 		private void OnDtmfDetected(string from, string localURI, int line, int signal)
 		{
-			if (this.onDtmfDetectedDelegate != null)
+			SipSdkDll.OnDtmfDetected handler = this.onDtmfDetectedDelegate;
+			if (handler != null)
 			{
 				if (_control.InvokeRequired)
 				{
 					// signal is passed on as the raw int received from the DLL; no conversion to a
 					// digit character happens here.
-					_control.BeginInvoke(this.onDtmfDetectedDelegate, new object[] {from, localURI, line, signal});
+					_control.BeginInvoke(handler, new object[] {from, localURI, line, signal});
 				}
 				else
 				{
-					this.onDtmfDetectedDelegate(from, localURI, line, signal);
+					handler(from, localURI, line, signal);
 				}
 			}
 		}
 
 		private void OnPlayfileStop(string from, string localURI, int line)
 		{
-			if (this.onPlayfileStopDelegate != null)
+			SipSdkDll.OnPlayfileStop handler = this.onPlayfileStopDelegate;
+			if (handler != null)
 			{
 				if (_control.InvokeRequired)
 				{
-					_control.BeginInvoke(this.onPlayfileStopDelegate, new object[] {from, localURI, line});
+					_control.BeginInvoke(handler, new object[] {from, localURI, line});
 				}
 				else
 				{
-					this.onPlayfileStopDelegate(from, localURI, line);
+					handler(from, localURI, line);
 				}
 			}
 		}
 
 		private void OnPIMIncomingMessage(string from, string subject, string message)
 		{
-			if (this.onPIMIncomingMessageDelegate != null)
+			SipSdkDll.OnPIMIncomingMessage handler = this.onPIMIncomingMessageDelegate;
+			if (handler != null)
 			{
 				if (_control.InvokeRequired)
 				{
 					// This event carries no line number, and the array order is from, subject,
 					// message, matching the delegate.
-					_control.BeginInvoke(this.onPIMIncomingMessageDelegate, new object[] {from, subject, message});
+					_control.BeginInvoke(handler, new object[] {from, subject, message});
 				}
 				else
 				{
-					this.onPIMIncomingMessageDelegate(from, subject, message);
+					handler(from, subject, message);
 				}
 			}
 		}
 
 		private void OnLocalMediaStarted(string from, string localURI, int line)
 		{
-			if (this.onLocalMediaStartedDelegate != null)
+			SipSdkDll.OnLocalMediaStarted handler = this.onLocalMediaStartedDelegate;
+			if (handler != null)
 			{
 				if (_control.InvokeRequired)
 				{
-					_control.BeginInvoke(this.onLocalMediaStartedDelegate, new object[] {from, localURI, line});
+					_control.BeginInvoke(handler, new object[] {from, localURI, line});
 				}
 				else
 				{
-					this.onLocalMediaStartedDelegate(from, localURI, line);
+					handler(from, localURI, line);
 				}
 			}
 		}
 
 		private void OnLocalMediaStoped(string from, string localURI, int line)
 		{
-			if (this.onLocalMediaStopedDelegate != null)
+			SipSdkDll.OnLocalMediaStoped handler = this.onLocalMediaStopedDelegate;
+			if (handler != null)
 			{
 				if (_control.InvokeRequired)
 				{
-					_control.BeginInvoke(this.onLocalMediaStopedDelegate, new object[] {from, localURI, line});
+					_control.BeginInvoke(handler, new object[] {from, localURI, line});
 				}
 				else
 				{
-					this.onLocalMediaStopedDelegate(from, localURI, line);
+					handler(from, localURI, line);
 				}
 			}
 		}
 		private void OnRemoteMediaStarted(string from, string localURI, int line)
 		{
-			if (this.onRemoteMediaStartedDelegate != null)
+			SipSdkDll.OnRemoteMediaStarted handler = this.onRemoteMediaStartedDelegate;
+			if (handler != null)
 			{
 				if (_control.InvokeRequired)
 				{
-					_control.BeginInvoke(this.onRemoteMediaStartedDelegate, new object[] {from, localURI, line});
+					_control.BeginInvoke(handler, new object[] {from, localURI, line});
 				}
 				else
 				{
-					this.onRemoteMediaStartedDelegate(from, localURI, line);
+					handler(from, localURI, line);
 				}
 			}
 		}
 
 		private void OnRemoteMediaStoped(string from, string localURI, int line)
 		{
-			if (this.onRemoteMediaStopedDelegate != null)
+			SipSdkDll.OnRemoteMediaStoped handler = this.onRemoteMediaStopedDelegate;
+			if (handler != null)
 			{
 				if (_control.InvokeRequired)
 				{
-					_control.BeginInvoke(this.onRemoteMediaStopedDelegate, new object[] {from, localURI, line});
+					_control.BeginInvoke(handler, new object[] {from, localURI, line});
 				}
 				else
 				{
-					this.onRemoteMediaStopedDelegate(from, localURI, line);
+					handler(from, localURI, line);
 				}
 			}
 		}
 
 		private void OnPostPagerMessageResult(string remoteURI, string messageText, int statusCode, string statusText)
 		{
-			if (this.onPostPagerMessageResultDelegate != null)
+			SipSdkDll.OnPostPagerMessageResult handler = this.onPostPagerMessageResultDelegate;
+			if (handler != null)
 			{
 				if (_control.InvokeRequired)
 				{
 					// The status code and text are passed on unchanged. The array must keep the
 					// order remoteURI, messageText, statusCode, statusText.
-					_control.BeginInvoke(this.onPostPagerMessageResultDelegate, new object[] {remoteURI, messageText, statusCode, statusText});
+					_control.BeginInvoke(handler, new object[] {remoteURI, messageText, statusCode, statusText});
 				}
 				else
 				{
-					this.onPostPagerMessageResultDelegate(remoteURI, messageText, statusCode, statusText);
+					handler(remoteURI, messageText, statusCode, statusText);
 				}
 			}
 		}
@@ -2033,62 +2071,66 @@ namespace selvorix.SipSdkLibrary
 		/// </summary>
 		private void OnOutgoingSipRequest(string messageText, string remoteAddress, int remotePort)
 		{
-			if (this.onOutgoingSipRequestDelegate != null)
+			SipSdkDll.OnOutgoingSipRequest handler = this.onOutgoingSipRequestDelegate;
+			if (handler != null)
 			{
 				if (_control.InvokeRequired)
 				{
 					// The message text is passed on as received; the array order is messageText,
 					// remoteAddress, remotePort.
-					_control.BeginInvoke(this.onOutgoingSipRequestDelegate, new object[] {messageText, remoteAddress, remotePort});
+					_control.BeginInvoke(handler, new object[] {messageText, remoteAddress, remotePort});
 				}
 				else
 				{
-					this.onOutgoingSipRequestDelegate(messageText, remoteAddress, remotePort);
+					handler(messageText, remoteAddress, remotePort);
 				}
 			}
 		}
 
 		private void OnOutgoingSipResponse(string messageText, string remoteAddress, int remotePort)
 		{
-			if (this.onOutgoingSipResponseDelegate != null)
+			SipSdkDll.OnOutgoingSipResponse handler = this.onOutgoingSipResponseDelegate;
+			if (handler != null)
 			{
 				if (_control.InvokeRequired)
 				{
-					_control.BeginInvoke(this.onOutgoingSipResponseDelegate, new object[] {messageText, remoteAddress, remotePort});
+					_control.BeginInvoke(handler, new object[] {messageText, remoteAddress, remotePort});
 				}
 				else
 				{
-					this.onOutgoingSipResponseDelegate(messageText, remoteAddress, remotePort);
+					handler(messageText, remoteAddress, remotePort);
 				}
 			}
 		}
 
 		private void OnIncomingSipRequest(string messageText, string remoteAddress, int remotePort)
 		{
-			if (this.onIncomingSipRequestDelegate != null)
+			SipSdkDll.OnIncomingSipRequest handler = this.onIncomingSipRequestDelegate;
+			if (handler != null)
 			{
 				if (_control.InvokeRequired)
 				{
-					_control.BeginInvoke(this.onIncomingSipRequestDelegate, new object[] {messageText, remoteAddress, remotePort});
+					_control.BeginInvoke(handler, new object[] {messageText, remoteAddress, remotePort});
 				}
 				else
 				{
-					this.onIncomingSipRequestDelegate(messageText, remoteAddress, remotePort);
+					handler(messageText, remoteAddress, remotePort);
 				}
 			}
 		}
 
 		private void OnIncomingSipResponse(string messageText, string remoteAddress, int remotePort)
 		{
-			if (this.onIncomingSipResponseDelegate != null)
+			SipSdkDll.OnIncomingSipResponse handler = this.onIncomingSipResponseDelegate;
+			if (handler != null)
 			{
 				if (_control.InvokeRequired)
 				{
-					_control.BeginInvoke(this.onIncomingSipResponseDelegate, new object[] {messageText, remoteAddress, remotePort});
+					_control.BeginInvoke(handler, new object[] {messageText, remoteAddress, remotePort});
 				}
 				else
 				{
-					this.onIncomingSipResponseDelegate(messageText, remoteAddress, remotePort);
+					handler(messageText, remoteAddress, remotePort);
 				}
 			}
 		}
@@ -2330,7 +2372,7 @@ namespace selvorix.SipSdkLibrary
 		/// <summary>
 		/// Dispose() method implmentation.
 		/// </summary>
-		/// <param name="disposing">True when called from Dispose(), false when called from the finalizer. In both cases the DLL instance is destroyed once.</param>
+		/// <param name="disposing">True when called from Dispose(), false when called from the finalizer. In both cases the DLL instance is destroyed once, by the wrapper that created it.</param>
 		protected virtual void Dispose(bool disposing)
 		{
 			// The pointer is copied and the field cleared before Destroy. A second Dispose, or the
@@ -2342,7 +2384,10 @@ namespace selvorix.SipSdkLibrary
 				this._pInstance = IntPtr.Zero;
 				// The field is already zero at this point, so if Destroy throws, the finalizer
 				// does not attempt it again.
-				SipSdkDll.Destroy(p);
+				if (_ownsInstance)
+				{
+					SipSdkDll.Destroy(p);
+				}
 			}
 		}
 	}

@@ -146,6 +146,46 @@ namespace selvorix.SipSdkLibrary.Tests
 			Assert.Equal(SipSdkDll.E_NOTINITIALIZED, ex.HResult);
 		}
 
+		[Fact]
+		public void EventsStillArriveAfterAGarbageCollection()
+		{
+			// Made on a thread of its own, so that no stale stack slot of this one keeps the
+			// delegates that the wrapper handed to the engine alive; a later wrapper follows.
+			SipSdkDllWrapper other = null;
+			var maker = new System.Threading.Thread(() => other = new SipSdkDllWrapper(control));
+			maker.Start();
+			maker.Join();
+			using (other)
+			using (new SipSdkDllWrapper(control))
+			{
+				string sent = null;
+				other.OnOutgoingSipRequestEvent += (message, address, port) => sent = message;
+				GC.Collect();
+				GC.WaitForPendingFinalizers();
+				other.UserID = "alice";
+				other.RegistrationProxy = "127.0.0.1:15346";
+				other.UDPPort = 15246;
+				other.Initialize("127.0.0.1");
+				other.Register();
+				Assert.True(WaitFor(() => sent != null));
+				Assert.StartsWith("REGISTER", sent);
+				other.Shutdown();
+			}
+		}
+
+		[Fact]
+		public void AWrapperGivenAnInstanceLeavesItToItsCreator()
+		{
+			IntPtr instance = SipSdkDll.Create(control.Handle);
+			new SipSdkDllWrapper(instance, control).Dispose();
+			using (var shared = new SipSdkDllWrapper(instance, control))
+			{
+				shared.UserID = "bob";
+				Assert.Equal("bob", shared.UserID);
+			}
+			Assert.Equal(SipSdkDll.S_OK, SipSdkDll.Destroy(instance));
+		}
+
 		private static bool WaitFor(Func<bool> condition)
 		{
 			DateTime until = DateTime.Now.AddSeconds(6);
