@@ -8,6 +8,7 @@ Public Class MainForm
     ''' </summary>
     Private PagerForms As New Dictionary(Of String, PagerForm)
     Private SipSdk As SipSdkDllWrapper
+    Private HandlersAdded As Boolean
 
 
 #Region "General"
@@ -344,33 +345,36 @@ Public Class MainForm
                 SipSdk.Realm = My.Settings.Realm
 
                 ' Handlers are attached before Initialize and Register, so events raised during
-                ' start-up and registration reach this form.
-                AddHandler SipSdk.OnStunSuccessEvent, AddressOf Me.OnStunSuccess
-                AddHandler SipSdk.OnStunSuccessEvent, AddressOf Me.OnStunSuccess
-                AddHandler SipSdk.OnStunFailureEvent, AddressOf Me.OnStunFailure
-                AddHandler SipSdk.OnRegisteredEvent, AddressOf Me.OnRegistered
-                AddHandler SipSdk.OnUnregisteredEvent, AddressOf Me.OnUnregistered
-                AddHandler SipSdk.OnRegisterFailedEvent, AddressOf Me.OnRegisterFailed
-                AddHandler SipSdk.OnAlertingEvent, AddressOf Me.OnAlerting
-                AddHandler SipSdk.OnConnectingLineEvent, AddressOf Me.OnConnectingLine
-                AddHandler SipSdk.OnTerminatedLineEvent, AddressOf Me.OnTerminatedLine
-                AddHandler SipSdk.OnConnectedLineEvent, AddressOf Me.OnConnected
-                AddHandler SipSdk.OnHoldLineEvent, AddressOf Me.OnHold
-                AddHandler SipSdk.OnRemoteHoldLineEvent, AddressOf Me.OnRemoteHold
-                AddHandler SipSdk.OnRedirectSuccessEvent, AddressOf Me.OnRedirectSuccess
-                AddHandler SipSdk.OnRedirectFailureEvent, AddressOf Me.OnRedirectFailure
-                AddHandler SipSdk.OnDtmfDetectedEvent, AddressOf Me.OnDTMF
-                AddHandler SipSdk.OnPlayfileStopEvent, AddressOf Me.OnPlayfileStop
-                AddHandler SipSdk.OnPIMIncomingMessageEvent, AddressOf Me.OnPIMIncomingMessage
-                AddHandler SipSdk.OnLocalMediaStartedEvent, AddressOf Me.OnLocalMediaStarted
-                AddHandler SipSdk.OnLocalMediaStopedEvent, AddressOf Me.OnLocalMediaStoped
-                AddHandler SipSdk.OnRemoteMediaStartedEvent, AddressOf Me.OnRemoteMediaStarted
-                AddHandler SipSdk.OnRemoteMediaStopedEvent, AddressOf Me.OnRemoteMediaStoped
-                AddHandler SipSdk.OnPostPagerMessageResultEvent, AddressOf Me.OnPostPagerMessageResult
-                AddHandler SipSdk.OnOutgoingSipRequestEvent, AddressOf Me.OnOutgoingSipRequest
-                AddHandler SipSdk.OnOutgoingSipResponseEvent, AddressOf Me.OnOutgoingSipResponse
-                AddHandler SipSdk.OnIncomingSipRequestEvent, AddressOf Me.OnIncomingSipRequest
-                AddHandler SipSdk.OnIncomingSipResponseEvent, AddressOf Me.OnIncomingSipResponse
+                ' start-up and registration reach this form. They are attached once: a later
+                ' Initialize, after Shutdown or a failed start, finds them in place.
+                If Not HandlersAdded Then
+                    AddHandler SipSdk.OnStunSuccessEvent, AddressOf Me.OnStunSuccess
+                    AddHandler SipSdk.OnStunFailureEvent, AddressOf Me.OnStunFailure
+                    AddHandler SipSdk.OnRegisteredEvent, AddressOf Me.OnRegistered
+                    AddHandler SipSdk.OnUnregisteredEvent, AddressOf Me.OnUnregistered
+                    AddHandler SipSdk.OnRegisterFailedEvent, AddressOf Me.OnRegisterFailed
+                    AddHandler SipSdk.OnAlertingEvent, AddressOf Me.OnAlerting
+                    AddHandler SipSdk.OnConnectingLineEvent, AddressOf Me.OnConnectingLine
+                    AddHandler SipSdk.OnTerminatedLineEvent, AddressOf Me.OnTerminatedLine
+                    AddHandler SipSdk.OnConnectedLineEvent, AddressOf Me.OnConnected
+                    AddHandler SipSdk.OnHoldLineEvent, AddressOf Me.OnHold
+                    AddHandler SipSdk.OnRemoteHoldLineEvent, AddressOf Me.OnRemoteHold
+                    AddHandler SipSdk.OnRedirectSuccessEvent, AddressOf Me.OnRedirectSuccess
+                    AddHandler SipSdk.OnRedirectFailureEvent, AddressOf Me.OnRedirectFailure
+                    AddHandler SipSdk.OnDtmfDetectedEvent, AddressOf Me.OnDTMF
+                    AddHandler SipSdk.OnPlayfileStopEvent, AddressOf Me.OnPlayfileStop
+                    AddHandler SipSdk.OnPIMIncomingMessageEvent, AddressOf Me.OnPIMIncomingMessage
+                    AddHandler SipSdk.OnLocalMediaStartedEvent, AddressOf Me.OnLocalMediaStarted
+                    AddHandler SipSdk.OnLocalMediaStopedEvent, AddressOf Me.OnLocalMediaStoped
+                    AddHandler SipSdk.OnRemoteMediaStartedEvent, AddressOf Me.OnRemoteMediaStarted
+                    AddHandler SipSdk.OnRemoteMediaStopedEvent, AddressOf Me.OnRemoteMediaStoped
+                    AddHandler SipSdk.OnPostPagerMessageResultEvent, AddressOf Me.OnPostPagerMessageResult
+                    AddHandler SipSdk.OnOutgoingSipRequestEvent, AddressOf Me.OnOutgoingSipRequest
+                    AddHandler SipSdk.OnOutgoingSipResponseEvent, AddressOf Me.OnOutgoingSipResponse
+                    AddHandler SipSdk.OnIncomingSipRequestEvent, AddressOf Me.OnIncomingSipRequest
+                    AddHandler SipSdk.OnIncomingSipResponseEvent, AddressOf Me.OnIncomingSipResponse
+                    HandlersAdded = True
+                End If
 
                 ' TransportType 0 puts the listen port on UDP; any other value puts it on TCP. The
                 ' unused transport always receives -1.

@@ -64,7 +64,9 @@ Public Class SelectLineForm
     End Sub
 
     Private Sub BtnTransfer_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnTransfer.Click
-        ' BtnTransfer has DialogResult OK, so the dialog closes after this call.
+        ' BtnTransfer has DialogResult OK, so the dialog closes after this call. RedirectCall moves
+        ' the SDK's current line, so the source line is made current first.
+        SipSdk.PhoneLine = SourceLine
         SipSdk.RedirectCall(DestinationLine)
     End Sub
 End Class

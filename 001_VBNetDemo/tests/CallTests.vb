@@ -229,6 +229,12 @@ Public Class CallTests
         Using peer As New SipPeer(15326), phone As New Phone()
             phone.Initialize()
             phone.ConnectCall(peer)
+            ' A second call on line 1 joins the conference by its box, which makes line 1 the SDK's
+            ' current line while row 0 stays selected.
+            phone.Form.LvIncomingCalls.Items(1).Selected = True
+            phone.ConnectCall(peer, 15402)
+            phone.Form.LvIncomingCalls.Items(0).Selected = True
+            phone.Form.LvIncomingCalls.Items(1).Checked = True
             phone.Form.TbSipUri.Text = ""
             phone.OnDialog(Of SelectLineForm)(Sub(dlg)
                                                   dlg.LvCallList.SelectedIndices.Clear()
@@ -239,6 +245,7 @@ Public Class CallTests
             Assert.True(Phone.WaitFor(Function() phone.Status = "Call transfer succeeded on line# 2"))
             Assert.Equal(SipSdkDll.ECallState.SIPSDK_CallState_Connected, phone.Sdk.GetCallState(2))
             Assert.Equal(SipSdkDll.ECallState.SIPSDK_CallState_Free, phone.Sdk.GetCallState(0))
+            Assert.Equal(SipSdkDll.ECallState.SIPSDK_CallState_Conferenced, phone.Sdk.GetCallState(1))
             Assert.Equal(2, phone.Sdk.PhoneLine)
             Assert.Empty(phone.MessageBoxes)
         End Using

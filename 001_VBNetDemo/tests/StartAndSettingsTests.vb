@@ -23,7 +23,8 @@ Public Class StartAndSettingsTests
     <Fact>
     Public Sub InitializeFillsTheWindowAndShutdownEmptiesIt()
         Phone.SetAccount("alice", 15160)
-        Using phone As New Phone()
+        Phone.Settings.SIPProxy = "127.0.0.1:15360"
+        Using registrar As New SipPeer(15360), phone As New Phone()
             phone.Initialize()
             Assert.Equal("Initialized", phone.Status)
             Assert.Equal(8, phone.Form.LvIncomingCalls.Items.Count)
@@ -48,6 +49,11 @@ Public Class StartAndSettingsTests
             phone.Initialize()
             Assert.Equal("Initialized", phone.Status)
             Assert.True(phone.Sdk.IsInitialized)
+            ' Each message is logged once after the second start too.
+            phone.Form.RegisterToolStripMenuItem.PerformClick()
+            Assert.NotNull(registrar.WaitFor("REGISTER"))
+            Phone.WaitFor(Function() False, 300)
+            Assert.Single(Text.RegularExpressions.Regex.Matches(phone.Form.TbSipLog.Text, "REGISTER sip:"))
             Assert.Empty(phone.MessageBoxes)
         End Using
     End Sub
