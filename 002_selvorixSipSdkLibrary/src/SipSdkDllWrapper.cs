@@ -68,6 +68,12 @@ namespace selvorix.SipSdkLibrary
 		/// existing instance leaves that to the one that created it.
 		/// </summary>
 		private bool _ownsInstance;
+		/// <summary>
+		/// The delegates handed to the DLL in SetupEventHandlers. The DLL holds only their function
+		/// pointers, so they are kept here for as long as this wrapper lives, or the garbage
+		/// collector would free them while the DLL can still call them.
+		/// </summary>
+		private readonly System.Collections.Generic.List<Delegate> _dllHandlers = new System.Collections.Generic.List<Delegate>();
 
 		/// <summary>
 		/// Creates an instance of the SipSdkDll (by calling SipSdkCreate())
@@ -1644,14 +1650,10 @@ namespace selvorix.SipSdkLibrary
 		#endregion
 
 		#region Events Hookup
-		// The delegates handed to the DLL. The DLL holds only their function pointers, so they
-		// are kept here for as long as this wrapper lives, or the garbage collector would free
-		// them while the DLL can still call them.
-		private readonly System.Collections.Generic.List<Delegate> _dllHandlers = new System.Collections.Generic.List<Delegate>();
-
-		private T Keep<T>(T handler) where T : class
+		// Roots a delegate handed to the DLL in _dllHandlers; see there.
+		private T Keep<T>(T handler) where T : Delegate
 		{
-			_dllHandlers.Add(handler as Delegate);
+			_dllHandlers.Add(handler);
 			return handler;
 		}
 

@@ -150,7 +150,8 @@ namespace selvorix.SipSdkLibrary.Tests
 		public void EventsStillArriveAfterAGarbageCollection()
 		{
 			// Made on a thread of its own, so that no stale stack slot of this one keeps the
-			// delegates that the wrapper handed to the engine alive; a later wrapper follows.
+			// delegates that the wrapper handed to the engine alive. The second wrapper replaces
+			// them in SipSdkDll's static handler fields.
 			SipSdkDllWrapper other = null;
 			var maker = new System.Threading.Thread(() => other = new SipSdkDllWrapper(control));
 			maker.Start();
