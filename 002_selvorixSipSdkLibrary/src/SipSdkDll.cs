@@ -482,18 +482,15 @@ namespace selvorix.SipSdkLibrary
 			IntPtr pInstance,
 			int nUDPPort);
 
-		/// <summary>
-		/// The parameter is named pnUDPPort, but it carries the TCP port value.
-		/// </summary>
 		[DllImport("VoIPSIPDll.dll", EntryPoint = "SIPSDK_GetTCPPort")]
 		public static extern int GetTCPPort(
 			IntPtr pInstance,
-			ref int pnUDPPort);
+			ref int pnTCPPort);
 
 		[DllImport("VoIPSIPDll.dll", EntryPoint = "SIPSDK_SetTCPPort")]
 		public static extern int SetTCPPort(
 			IntPtr pInstance,
-			int nUDPPort);
+			int nTCPPort);
 
 		[DllImport("VoIPSIPDll.dll")]
 		public static extern int SIPSDK_GetForwardURI(
@@ -1085,13 +1082,11 @@ namespace selvorix.SipSdkLibrary
 			out string szIdentity)
 		{
 			szIdentity = null;
-			// The buffer is named sbDisplayName, but it holds the identity string, not the display
-			// name.
-			StringBuilder sbDisplayName = new StringBuilder(SIPSDK_MAX_STRLEN);
-			int retVal = SIPSDK_GetIdentity(pInstance, sbDisplayName);
+			StringBuilder sbIdentity = new StringBuilder(SIPSDK_MAX_STRLEN);
+			int retVal = SIPSDK_GetIdentity(pInstance, sbIdentity);
 			if (retVal == SipSdkDll.S_OK)
 			{
-				szIdentity = sbDisplayName.ToString();
+				szIdentity = sbIdentity.ToString();
 			}
 			return retVal;
 		}

@@ -16,13 +16,13 @@ namespace selvorix.SipSdkLibrary
 	public class SipSdkDllWrapper : IDisposable
 	{
 		// events
-		private SipSdkDll.OnStunSuccess onStunSuccessDelegate;
 		/// <summary>
 		/// This field and those below hold the application's subscribers, added through the
 		/// matching events further down. Each stays null until the first subscription and returns
 		/// to null when the last handler is removed. They are not the delegates handed to the DLL
 		/// in SetupEventHandlers.
 		/// </summary>
+		private SipSdkDll.OnStunSuccess onStunSuccessDelegate;
 		private SipSdkDll.OnStunFailure onStunFailureDelegate;
 
 		private SipSdkDll.OnRegistered			onRegisteredDelegate;
@@ -488,7 +488,7 @@ namespace selvorix.SipSdkLibrary
 
 		/// <summary>
 		/// Adds a call to the conference, it has to be in connected or hold state.
-		/// The conferences implementation of SipSdkLibrarymix all media sessions (audio for now)
+		/// The conferences implementation of SipSdkLibrary mixes all media sessions (audio for now)
 		/// and sends it mixed to the SPEAKER. So in the conference you can hear everybody.
 		/// <para>The Mix class needs SSE2 support.</para>
 		/// </summary>
@@ -500,7 +500,7 @@ namespace selvorix.SipSdkLibrary
 
 		/// <summary>
 		/// Removes a call from the conference, it has to be connected
-		/// The conferences implementation of SipSdkLibrarymix all media sessions (audio for now)
+		/// The conferences implementation of SipSdkLibrary mixes all media sessions (audio for now)
 		/// and sends it mixed to the SPEAKER. So in the conference you can hear everybody.
 		/// Remove all media sessions from the conference.
 		/// This stops the playback of mixed media.
@@ -1469,7 +1469,7 @@ namespace selvorix.SipSdkLibrary
 		}
 
 		/// <summary>
-		/// Gets the SIP Account's OutboundAcceptLanguageProxy via a sub-function of GetUserInfo.
+		/// Gets the SIP Account's AcceptLanguage via a sub-function of GetUserInfo.
 		/// </summary>
 		public string AcceptLanguage
 		{
