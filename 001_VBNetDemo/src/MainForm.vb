@@ -410,8 +410,8 @@ Public Class MainForm
                 ' the SDK.
                 LbCodecs.Items.Clear()
                 Dim nNumCodecs As Integer = SipSdk.VoiceCodecCount
-                For LineNo = 0 To nNumCodecs - 1
-                    Dim sCodec As String = SipSdk.GetVoiceCodecName(LineNo)
+                For CodecNo As Integer = 0 To nNumCodecs - 1
+                    Dim sCodec As String = SipSdk.GetVoiceCodecName(CodecNo)
 
                     Dim nIndex As Integer = LbCodecs.Items.Add(sCodec)
                     LbCodecs.SelectedIndices.Add(nIndex)
@@ -422,8 +422,8 @@ Public Class MainForm
                 Dim sCurrentDeviceName As String = SipSdk.OutputDeviceName
                 Dim nCurrentDeviceIndex As Integer = 0
                 If nNumDevices > 0 Then
-                    For LineNo = 0 To nNumDevices - 1
-                        Dim sDeviceName As String = SipSdk.GetOutDevName(LineNo)
+                    For DeviceNo As Integer = 0 To nNumDevices - 1
+                        Dim sDeviceName As String = SipSdk.GetOutDevName(DeviceNo)
 
                         Dim nIndex As Integer = CbSpeakerDevice.Items.Add(sDeviceName)
                         If sDeviceName = sCurrentDeviceName Then
@@ -447,8 +447,8 @@ Public Class MainForm
                 sCurrentDeviceName = SipSdk.InputDeviceName
                 nCurrentDeviceIndex = 0
                 If nNumDevices > 0 Then
-                    For LineNo = 0 To nNumDevices - 1
-                        Dim sDeviceName As String = SipSdk.GetInDevName(LineNo)
+                    For DeviceNo As Integer = 0 To nNumDevices - 1
+                        Dim sDeviceName As String = SipSdk.GetInDevName(DeviceNo)
 
                         Dim nIndex As Integer = CbMicrophoneDevice.Items.Add(sDeviceName)
                         If sDeviceName = sCurrentDeviceName Then
@@ -547,7 +547,7 @@ Public Class MainForm
 
 #Region "Settings"
 
-    Private Sub AccountToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SIPAccountToolStripMenuItem.Click
+    Private Sub SIPAccountToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SIPAccountToolStripMenuItem.Click
 
         Dim dlg As New AccountSettingsForm(Me, SipSdk)
         Dim result As DialogResult = dlg.ShowDialog(Me)
@@ -1163,8 +1163,8 @@ Public Class MainForm
             SipSdk.SelectAllVoiceCodecs()
 
             LbCodecs.SelectedIndices.Clear()
-            For LineNo As Integer = 0 To LbCodecs.Items.Count - 1
-                LbCodecs.SelectedIndices.Add(LineNo)
+            For CodecNo As Integer = 0 To LbCodecs.Items.Count - 1
+                LbCodecs.SelectedIndices.Add(CodecNo)
             Next
 
         Catch ex As Exception
@@ -1213,33 +1213,33 @@ Public Class MainForm
     Private Sub BtnAudioCodecUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnAudioCodecUp.Click
 
 
-        Dim LineNo As Integer = LbCodecs.SelectedIndex
-        If LineNo > 0 Then
-            Dim NewLineNo As Integer = LineNo - 1
-            SipSdk.SetAudioCodecIndex(LineNo, NewLineNo)
+        Dim CodecNo As Integer = LbCodecs.SelectedIndex
+        If CodecNo > 0 Then
+            Dim NewCodecNo As Integer = CodecNo - 1
+            SipSdk.SetAudioCodecIndex(CodecNo, NewCodecNo)
 
-            Dim SelectedItem As Object = LbCodecs.Items(NewLineNo)
-            LbCodecs.Items.RemoveAt(NewLineNo)
-            LbCodecs.Items.Insert(LineNo, SelectedItem)
+            Dim NeighborItem As Object = LbCodecs.Items(NewCodecNo)
+            LbCodecs.Items.RemoveAt(NewCodecNo)
+            LbCodecs.Items.Insert(CodecNo, NeighborItem)
         End If
 
     End Sub
 
     ''' <summary>
     ''' Example: items a, b, c with a selected (index 0). b is removed and reinserted at 0, giving
-    ''' b, a, c. The guard rejects no selection (-1) and the last item, so NewLineNo is always a
+    ''' b, a, c. The guard rejects no selection (-1) and the last item, so NewCodecNo is always a
     ''' valid index.
     ''' </summary>
     Private Sub BtnAudioCodecDown_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnAudioCodecDown.Click
 
-        Dim LineNo As Integer = LbCodecs.SelectedIndex
-        If LineNo >= 0 And LineNo < LbCodecs.Items.Count - 1 Then
-            Dim NewLineNo As Integer = LineNo + 1
-            SipSdk.SetAudioCodecIndex(LineNo, NewLineNo)
+        Dim CodecNo As Integer = LbCodecs.SelectedIndex
+        If CodecNo >= 0 And CodecNo < LbCodecs.Items.Count - 1 Then
+            Dim NewCodecNo As Integer = CodecNo + 1
+            SipSdk.SetAudioCodecIndex(CodecNo, NewCodecNo)
 
-            Dim SelectedItem As Object = LbCodecs.Items(NewLineNo)
-            LbCodecs.Items.RemoveAt(NewLineNo)
-            LbCodecs.Items.Insert(LineNo, SelectedItem)
+            Dim NeighborItem As Object = LbCodecs.Items(NewCodecNo)
+            LbCodecs.Items.RemoveAt(NewCodecNo)
+            LbCodecs.Items.Insert(CodecNo, NeighborItem)
         End If
 
     End Sub
@@ -1311,8 +1311,6 @@ Public Class MainForm
     End Sub
 
     Private Sub OnConnected(ByVal sFromURI As String, ByVal sLocalURI As String, ByVal nLine As Integer)
-
-        Dim lvItem As ListViewItem = LvIncomingCalls.Items(nLine)
 
         Dim Status As String = "Connected"
         SetLineStatus(nLine, Status, sFromURI)
